@@ -1,0 +1,78 @@
+Imports Galnelia.Biometria
+
+Namespace My
+
+    Partial Friend Class MyApplication
+
+        Private Sub MyApplication_Startup(ByVal sender As Object, ByVal e As ApplicationServices.StartupEventArgs) Handles Me.Startup
+            Dim i As Form = Nothing
+
+            Try
+                m_appPath = My.Application.Info.DirectoryPath
+                If Not m_appPath.EndsWith("\") Then
+                    m_appPath &= "\"
+                End If
+
+                ' A missing argument throws and ends in the handler below; a non-numeric one
+                ' leaves the device number at 0.
+                Integer.TryParse(My.Application.CommandLineArgs(0), m_numeroEquipamento)
+
+                ' Only the first argument containing a slash is checked; with none, the selector
+                ' is Nothing and no schedule flag is set.
+                Select Case My.Application.CommandLineArgs.Where(Function(x) x.Contains("/")).FirstOrDefault()?.ToLower()
+                    Case "/datahora"
+                        m_agendaDataHora = True
+                    Case "/lista"
+                        m_agendaLista = True
+                    Case "/horarios"
+                        m_agendaHorarios = True
+                    Case "/sirene"
+                        m_agendaSirene = True
+                    Case "/coleta"
+                        m_agendaColeta = True
+                End Select
+
+                If My.Application.CommandLineArgs.Any(Function(x) x.ToLower() = "idflex") Then
+                    Modelo = Comunicacao.TipoModelo.IdFlex
+                End If
+
+                ' This check runs after IdFlex, so IdFace wins when both are given.
+                If My.Application.CommandLineArgs.Any(Function(x) x.ToLower() = "idface") Then
+                    Modelo = Comunicacao.TipoModelo.IdFace
+                End If
+
+                ' This is set before the screen argument is read, so a scheduled run with bad
+                ' arguments logs the error without a message box.
+                If m_agendaDataHora OrElse m_agendaLista OrElse m_agendaHorarios OrElse m_agendaSirene OrElse m_agendaColeta Then
+                    m_silence = True
+                End If
+
+                Select Case My.Application.CommandLineArgs(1).ToLower()
+                    Case "config"
+                        i = My.Forms.frmCONFIG
+                    Case "env"
+                        i = My.Forms.frmENVIAR
+                    Case "rec"
+                        i = My.Forms.frmRECEBER
+                    Case "mandig"
+                        i = My.Forms.frmMANUTENCAO_BIOMETRIA
+                    Case "caddig"
+                        i = My.Forms.frmFUNCIONARIO_DIGITAIS
+                        FuncionarioIDBio = CInt(My.Application.CommandLineArgs(2))
+                End Select
+            Catch ar As Exception
+                Mensagem("Parâmetros incorretos", MsgBoxStyle.Critical)
+                GravaErro(ar)
+                End
+            End Try
+
+            If i Is Nothing Then
+                End
+            Else
+                My.Application.MainForm = i
+            End If
+        End Sub
+
+    End Class
+
+End Namespace
