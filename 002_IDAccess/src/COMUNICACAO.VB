@@ -65,6 +65,15 @@ Public Class Comunicacao
         RepIdx
     End Enum
 
+    ''' <summary>
+    ''' Stored in funcionarios_digitais.tipo_biometria; RepIDX keeps its fingerprints as 15 and faces as 16.
+    ''' </summary>
+    Public Enum enumTipoBiometria As Integer
+        Digital_10X = 14
+        Digital_1X = 15
+        Face = 16
+    End Enum
+
 #End Region
 
 #Region "Variáveis Privadas"

@@ -24,7 +24,7 @@ Public Class DataTableListaDigitais
                            tipoBiometria As Int32)
 
         Dim dba As New BancoDeDados
-        Dim conn As Galnelia.DBA.IDBConnection = dba.RetornaConexao()
+        Dim conn As Secullum.DBA.IDBConnection = dba.RetornaConexao()
 
         ' Stripped before the lookup so the query and the stored n_identificador use the same
         ' form.

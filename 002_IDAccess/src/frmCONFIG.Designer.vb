@@ -25,27 +25,27 @@ Partial Class frmCONFIG
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmCONFIG))
         Me.Label11 = New System.Windows.Forms.Label()
         Me.PictureBox2 = New System.Windows.Forms.PictureBox()
-        Me.btnCancelar = New Galnelia.ControlsNet.secBOTAO()
-        Me.btnCONCLUIR = New Galnelia.ControlsNet.secBOTAO()
-        Me.pnlCOMUNICACAO = New Galnelia.ControlsNet.secPANEL()
+        Me.btnCancelar = New Secullum.ControlsNet.secBOTAO()
+        Me.btnCONCLUIR = New Secullum.ControlsNet.secBOTAO()
+        Me.pnlCOMUNICACAO = New Secullum.ControlsNet.secPANEL()
         Me.lblCOMUNICANDO = New System.Windows.Forms.Label()
         Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
-        Me.btnENVIAR = New Galnelia.ControlsNet.secFLATBOTAO()
-        Me.btnRECEBER = New Galnelia.ControlsNet.secFLATBOTAO()
-        Me.SecPANEL1 = New Galnelia.ControlsNet.secPANEL()
+        Me.btnENVIAR = New Secullum.ControlsNet.secFLATBOTAO()
+        Me.btnRECEBER = New Secullum.ControlsNet.secFLATBOTAO()
+        Me.SecPANEL1 = New Secullum.ControlsNet.secPANEL()
         Me.lblULTIMO_REGISTRO_LIDO = New System.Windows.Forms.Label()
-        Me.txtULTIMO_REGISTRO_LIDO = New Galnelia.ControlsNet.secTEXT()
-        Me.txtIP = New Galnelia.ControlsNet.secTEXT()
-        Me.txtSENHA = New Galnelia.ControlsNet.secTEXT()
+        Me.txtULTIMO_REGISTRO_LIDO = New Secullum.ControlsNet.secTEXT()
+        Me.txtIP = New Secullum.ControlsNet.secTEXT()
+        Me.txtSENHA = New Secullum.ControlsNet.secTEXT()
         Me.lblSENHA = New System.Windows.Forms.Label()
         Me.lblREDE = New System.Windows.Forms.Label()
-        Me.txtUSUARIO = New Galnelia.ControlsNet.secTEXT()
+        Me.txtUSUARIO = New Secullum.ControlsNet.secTEXT()
         Me.lblUSUARIO = New System.Windows.Forms.Label()
-        Me.txtGATEWAY = New Galnelia.ControlsNet.secTEXT()
+        Me.txtGATEWAY = New Secullum.ControlsNet.secTEXT()
         Me.lblGATEWAY = New System.Windows.Forms.Label()
-        Me.txtMASCARA = New Galnelia.ControlsNet.secTEXT()
+        Me.txtMASCARA = New Secullum.ControlsNet.secTEXT()
         Me.lblMASCARA = New System.Windows.Forms.Label()
-        Me.txtPORTA = New Galnelia.ControlsNet.secTEXT()
+        Me.txtPORTA = New Secullum.ControlsNet.secTEXT()
         Me.lblPORTA = New System.Windows.Forms.Label()
         Me.lblIP = New System.Windows.Forms.Label()
         Me.chkPERMITIR_NUMERO_PROVISORIO_COM_VIRGULA = New System.Windows.Forms.CheckBox()
@@ -403,32 +403,32 @@ Partial Class frmCONFIG
     End Sub
     Friend WithEvents Label11 As System.Windows.Forms.Label
     Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
-    Friend WithEvents btnCancelar As Galnelia.ControlsNet.secBOTAO
-    Friend WithEvents btnCONCLUIR As Galnelia.ControlsNet.secBOTAO
-    Friend WithEvents pnlCOMUNICANDO As Galnelia.ControlsNet.secPANEL
-    Friend WithEvents btnCANCELAR_OP As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents btnCancelar As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnCONCLUIR As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents pnlCOMUNICANDO As Secullum.ControlsNet.secPANEL
+    Friend WithEvents btnCANCELAR_OP As Secullum.ControlsNet.secBOTAO
     Friend WithEvents prbCOMUNICANDO As System.Windows.Forms.ProgressBar
     Friend WithEvents Label37 As System.Windows.Forms.Label
-    Friend WithEvents btnENVIAR As Galnelia.ControlsNet.secFLATBOTAO
-    Friend WithEvents btnRECEBER As Galnelia.ControlsNet.secFLATBOTAO
-    Friend WithEvents pnlCOMUNICACAO As Galnelia.ControlsNet.secPANEL
+    Friend WithEvents btnENVIAR As Secullum.ControlsNet.secFLATBOTAO
+    Friend WithEvents btnRECEBER As Secullum.ControlsNet.secFLATBOTAO
+    Friend WithEvents pnlCOMUNICACAO As Secullum.ControlsNet.secPANEL
     Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
     Friend WithEvents lblCOMUNICANDO As System.Windows.Forms.Label
-    Friend WithEvents SecPANEL1 As Galnelia.ControlsNet.secPANEL
-    Friend WithEvents txtUSUARIO As Galnelia.ControlsNet.secTEXT
+    Friend WithEvents SecPANEL1 As Secullum.ControlsNet.secPANEL
+    Friend WithEvents txtUSUARIO As Secullum.ControlsNet.secTEXT
     Friend WithEvents lblUSUARIO As System.Windows.Forms.Label
-    Friend WithEvents txtGATEWAY As Galnelia.ControlsNet.secTEXT
+    Friend WithEvents txtGATEWAY As Secullum.ControlsNet.secTEXT
     Friend WithEvents lblGATEWAY As System.Windows.Forms.Label
-    Friend WithEvents txtMASCARA As Galnelia.ControlsNet.secTEXT
+    Friend WithEvents txtMASCARA As Secullum.ControlsNet.secTEXT
     Friend WithEvents lblMASCARA As System.Windows.Forms.Label
-    Friend WithEvents txtPORTA As Galnelia.ControlsNet.secTEXT
+    Friend WithEvents txtPORTA As Secullum.ControlsNet.secTEXT
     Friend WithEvents lblPORTA As System.Windows.Forms.Label
     Friend WithEvents lblIP As System.Windows.Forms.Label
     Friend WithEvents lblREDE As System.Windows.Forms.Label
-    Friend WithEvents txtSENHA As Galnelia.ControlsNet.secTEXT
+    Friend WithEvents txtSENHA As Secullum.ControlsNet.secTEXT
     Friend WithEvents lblSENHA As System.Windows.Forms.Label
-    Friend WithEvents txtIP As Galnelia.ControlsNet.secTEXT
-    Friend WithEvents txtULTIMO_REGISTRO_LIDO As Galnelia.ControlsNet.secTEXT
+    Friend WithEvents txtIP As Secullum.ControlsNet.secTEXT
+    Friend WithEvents txtULTIMO_REGISTRO_LIDO As Secullum.ControlsNet.secTEXT
     Friend WithEvents lblULTIMO_REGISTRO_LIDO As System.Windows.Forms.Label
     Friend WithEvents lblOUTROS As System.Windows.Forms.Label
     Friend WithEvents chkPERMITIR_NUMERO_PROVISORIO_COM_VIRGULA As System.Windows.Forms.CheckBox

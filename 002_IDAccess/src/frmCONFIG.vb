@@ -12,7 +12,7 @@ Public Class frmCONFIG
     ''' record number or the checkbox do not set it.
     ''' </summary>
     Private m_alterouDados As Boolean
-    Private m_traducao As New Galnelia.Traducao.Traducao
+    Private m_traducao As New Secullum.Traducao.Traducao
 
     Private Sub frmCONFIG_PRIMMEACESSO_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         m_idAccess = New Comunicacao

@@ -430,7 +430,7 @@ Public Class frmFUNCIONARIO_DIGITAIS
         sSQL.Append("FROM funcionarios_digitais ")
         sSQL.Append("WHERE funcionario_id = ")
         sSQL.Append(FuncionarioIDBio)
-        sSQL.Append("AND tipo_biometria = ")
+        sSQL.Append(" AND tipo_biometria = ")
         sSQL.Append(TipoBiometria)
         sSQL.Append(" ORDER BY dedo")
 

@@ -32,21 +32,21 @@ Partial Class frmMANUTENCAO_BIOMETRIA
         Me.Label1 = New System.Windows.Forms.Label()
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
         Me.dgvDIGITAIS_EQUIPAMENTO = New System.Windows.Forms.DataGridView()
-        Me.btnLISTAR = New Galnelia.ControlsNet.secBOTAO()
-        Me.btnAPAGAR_EQUIP = New Galnelia.ControlsNet.secBOTAO()
+        Me.btnLISTAR = New Secullum.ControlsNet.secBOTAO()
+        Me.btnAPAGAR_EQUIP = New Secullum.ControlsNet.secBOTAO()
         Me.dgvDIGITAIS_SISTEMA = New System.Windows.Forms.DataGridView()
-        Me.btnRECEBER = New Galnelia.ControlsNet.secBOTAO()
-        Me.btnENVIAR = New Galnelia.ControlsNet.secBOTAO()
-        Me.btnDESMARCAR_LOCAL = New Galnelia.ControlsNet.secFLATBOTAO()
-        Me.btnMARCAR_LOCAL = New Galnelia.ControlsNet.secFLATBOTAO()
-        Me.btnDESMARCAR_EQUIP = New Galnelia.ControlsNet.secFLATBOTAO()
-        Me.btnMARCAR_EQUIP = New Galnelia.ControlsNet.secFLATBOTAO()
+        Me.btnRECEBER = New Secullum.ControlsNet.secBOTAO()
+        Me.btnENVIAR = New Secullum.ControlsNet.secBOTAO()
+        Me.btnDESMARCAR_LOCAL = New Secullum.ControlsNet.secFLATBOTAO()
+        Me.btnMARCAR_LOCAL = New Secullum.ControlsNet.secFLATBOTAO()
+        Me.btnDESMARCAR_EQUIP = New Secullum.ControlsNet.secFLATBOTAO()
+        Me.btnMARCAR_EQUIP = New Secullum.ControlsNet.secFLATBOTAO()
         Me.lblT_LOCAL = New System.Windows.Forms.Label()
         Me.lblT_EQUIP = New System.Windows.Forms.Label()
-        Me.btnAPAGAR_LOCAL = New Galnelia.ControlsNet.secBOTAO()
-        Me.pnlCOMUNICANDO = New Galnelia.ControlsNet.secPANEL()
+        Me.btnAPAGAR_LOCAL = New Secullum.ControlsNet.secBOTAO()
+        Me.pnlCOMUNICANDO = New Secullum.ControlsNet.secPANEL()
         Me.lblINFO = New System.Windows.Forms.Label()
-        Me.btnCANCELAR_COMU = New Galnelia.ControlsNet.secBOTAO()
+        Me.btnCANCELAR_COMU = New Secullum.ControlsNet.secBOTAO()
         Me.prbCOMUNICANDO = New System.Windows.Forms.ProgressBar()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()
@@ -408,21 +408,21 @@ Partial Class frmMANUTENCAO_BIOMETRIA
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
     Friend WithEvents dgvDIGITAIS_EQUIPAMENTO As System.Windows.Forms.DataGridView
-    Friend WithEvents btnLISTAR As Galnelia.ControlsNet.secBOTAO
-    Friend WithEvents btnAPAGAR_EQUIP As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents btnLISTAR As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnAPAGAR_EQUIP As Secullum.ControlsNet.secBOTAO
     Friend WithEvents dgvDIGITAIS_SISTEMA As System.Windows.Forms.DataGridView
-    Friend WithEvents btnRECEBER As Galnelia.ControlsNet.secBOTAO
-    Friend WithEvents btnENVIAR As Galnelia.ControlsNet.secBOTAO
-    Friend WithEvents btnDESMARCAR_LOCAL As Galnelia.ControlsNet.secFLATBOTAO
-    Friend WithEvents btnMARCAR_LOCAL As Galnelia.ControlsNet.secFLATBOTAO
-    Friend WithEvents btnDESMARCAR_EQUIP As Galnelia.ControlsNet.secFLATBOTAO
-    Friend WithEvents btnMARCAR_EQUIP As Galnelia.ControlsNet.secFLATBOTAO
+    Friend WithEvents btnRECEBER As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnENVIAR As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnDESMARCAR_LOCAL As Secullum.ControlsNet.secFLATBOTAO
+    Friend WithEvents btnMARCAR_LOCAL As Secullum.ControlsNet.secFLATBOTAO
+    Friend WithEvents btnDESMARCAR_EQUIP As Secullum.ControlsNet.secFLATBOTAO
+    Friend WithEvents btnMARCAR_EQUIP As Secullum.ControlsNet.secFLATBOTAO
     Friend WithEvents lblT_LOCAL As System.Windows.Forms.Label
     Friend WithEvents lblT_EQUIP As System.Windows.Forms.Label
-    Friend WithEvents btnAPAGAR_LOCAL As Galnelia.ControlsNet.secBOTAO
-    Friend WithEvents pnlCOMUNICANDO As Galnelia.ControlsNet.secPANEL
+    Friend WithEvents btnAPAGAR_LOCAL As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents pnlCOMUNICANDO As Secullum.ControlsNet.secPANEL
     Friend WithEvents lblINFO As System.Windows.Forms.Label
-    Friend WithEvents btnCANCELAR_COMU As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents btnCANCELAR_COMU As Secullum.ControlsNet.secBOTAO
     Friend WithEvents prbCOMUNICANDO As System.Windows.Forms.ProgressBar
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
     Friend WithEvents Label2 As System.Windows.Forms.Label

@@ -15,7 +15,7 @@ Public Class frmMANUTENCAO_BIOMETRIA
     ''' </summary>
     Private m_cancelou As Boolean
 
-    Private m_traducao As New Galnelia.Traducao.Traducao
+    Private m_traducao As New Secullum.Traducao.Traducao
 
 #End Region
 
@@ -549,7 +549,7 @@ Finalizar:
     Private Sub AtualizaGridSistema()
 
         ' Carrega os templates recebidos
-        Dim banco As Galnelia.DBA.IDBConnection = New BancoDeDados().RetornaConexao()
+        Dim banco As Secullum.DBA.IDBConnection = New BancoDeDados().RetornaConexao()
         Dim tmpCarga As DataTable
 
         ' Cria a query

@@ -1,4 +1,3 @@
-Imports Galnelia.Biometria
 
 Namespace My
 

@@ -1,0 +1,47 @@
+Imports System.IO
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' What the tests share: an empty database, employees in it, and a folder for the program's files.
+''' </summary>
+Public Module Ambiente
+
+    Public Function Conexao() As Secullum.DBA.IDBConnection
+        Return New IDAccess.BancoDeDados().RetornaConexao()
+    End Function
+
+    Public Sub LimparBanco()
+        For Each tabela In {"funcionarios_digitais", "funcionarios", "configs"}
+            Dim conn = Conexao()
+            conn.Inicia_Delete(tabela)
+            conn.Atualiza()
+        Next
+    End Sub
+
+    Public Function IncluirFuncionario(nome As String, nIdentificador As String, Optional pis As String = Nothing, Optional cpf As String = Nothing) As Integer
+        Dim conn = Conexao()
+        conn.Inicia_Insert("funcionarios")
+        conn.Insere_Campo("nome", nome, Secullum.DBA.TiposCampos.CARACTERE)
+        conn.Insere_Campo("n_identificador", nIdentificador, Secullum.DBA.TiposCampos.CARACTERE)
+        conn.Insere_Campo("n_pis", pis, Secullum.DBA.TiposCampos.CARACTERE)
+        conn.Insere_Campo("cpf", cpf, Secullum.DBA.TiposCampos.CARACTERE)
+        conn.Insere_Campo("empresa_id", 1, Secullum.DBA.TiposCampos.INTEIRO)
+        conn.Atualiza()
+        Return CInt(conn.RetornaTabela("select max(id) from funcionarios", 0).Rows(0)(0))
+    End Function
+
+    Public Function Digitais(Optional onde As String = "1 = 1") As DataTable
+        Return Conexao().RetornaTabela("select * from funcionarios_digitais where " & onde & " order by id", 0)
+    End Function
+
+    ''' <summary>
+    ''' A new empty folder, ending with a separator as the programs' application path does.
+    ''' </summary>
+    Public Function NovaPasta() As String
+        Dim pasta = Path.Combine(Path.GetTempPath(), "idtests-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(pasta)
+        Return pasta
+    End Function
+
+End Module
