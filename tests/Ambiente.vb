@@ -44,4 +44,24 @@ Public Module Ambiente
         Return pasta
     End Function
 
+    Public Function PortaLivre() As Integer
+        Dim ouvinte As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        ouvinte.Start()
+        Dim porta = CType(ouvinte.LocalEndpoint, Net.IPEndPoint).Port
+        ouvinte.Stop()
+        Return porta
+    End Function
+
+    ''' <summary>
+    ''' One line of fun_sai.txt, the fixed-width employee file that the larger program writes.
+    ''' </summary>
+    Public Function LinhaFuncionario(identificador As String, nome As String, documento As String, Optional situacao As String = "N",
+                                     Optional exclusao As String = " ", Optional senha As String = "0", Optional provisorio As String = "") As String
+        Return identificador.PadLeft(20, "0"c) & "    " & nome.PadRight(50) & documento.PadRight(20) & situacao & exclusao & senha.PadLeft(6, "0"c) & "   " & provisorio
+    End Function
+
+    Public Sub EscreverArquivo(caminho As String, ParamArray linhas As String())
+        File.WriteAllLines(caminho, linhas, Text.Encoding.Default)
+    End Sub
+
 End Module

@@ -1522,7 +1522,7 @@ Public Class Comunicacao
     Private Function CarregarDadosRegrasDeAcesso(ByVal funcionario As Funcionario) As RegraAcessoJson
         Dim regraAcesso As New RegraAcessoJson
 
-        regraAcesso.Nome = m_traducao.TraduzPalavra("Regra acesso pessoa") & " " & funcionario.Codigo
+        regraAcesso.Nome = m_traducao.TraduzPalavra("Regra acesso pessoa") & " " & funcionario.Matricula
         regraAcesso.Prioridade = 1
         regraAcesso.Tipo = 1
 
