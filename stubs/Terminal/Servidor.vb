@@ -253,12 +253,13 @@ Public Class Servidor
     End Function
 
     ''' <summary>
-    ''' A template is the marker that the programs look for, then the mean grey of each cell of a grid
-    ''' laid over the image: 16 x 16 cells, or 4 x 4 when the image has little contrast. The quality,
-    ''' 0 to 100, grows with the contrast (the standard deviation of the grey levels).
+    ''' A template is the marker that the programs look for, then the ridge direction in each cell of a
+    ''' grid laid over the image (0 to 255 for 0 to 180 degrees, from the grey-level gradients): 16 x 16
+    ''' cells, or 4 x 4 when the image has little contrast. The quality, 0 to 100, grows with the
+    ''' contrast (the standard deviation of the grey levels).
     ''' </summary>
     Public Shared Function ExtrairTemplate(imagem As Byte(), largura As Integer, altura As Integer) As JObject
-        If largura <= 0 OrElse altura <= 0 OrElse imagem.Length < largura * altura Then Throw New ErroTerminal(400, 1, "Invalid image")
+        If largura <= 2 OrElse altura <= 2 OrElse imagem.Length < largura * altura Then Throw New ErroTerminal(400, 1, "Invalid image")
         Dim media = imagem.Take(largura * altura).Average(Function(p) CDbl(p))
         Dim desvio = Math.Sqrt(imagem.Take(largura * altura).Average(Function(p) (p - media) ^ 2))
         Dim qualidade = Math.Min(100, CInt(desvio * 2))
@@ -266,22 +267,27 @@ Public Class Servidor
         Dim template As New List(Of Byte)(Encoding.ASCII.GetBytes("ICRS21"))
         For cy = 0 To celulas - 1
             For cx = 0 To celulas - 1
-                Dim soma As Long = 0, n As Long = 0
-                For y = cy * altura \ celulas To (cy + 1) * altura \ celulas - 1
-                    For x = cx * largura \ celulas To (cx + 1) * largura \ celulas - 1
-                        soma += imagem(y * largura + x)
-                        n += 1
+                Dim gxx, gyy, gxy As Double
+                For y = Math.Max(1, cy * altura \ celulas) To Math.Min(altura - 2, (cy + 1) * altura \ celulas - 1)
+                    For x = Math.Max(1, cx * largura \ celulas) To Math.Min(largura - 2, (cx + 1) * largura \ celulas - 1)
+                        Dim gx = CDbl(imagem(y * largura + x + 1)) - imagem(y * largura + x - 1)
+                        Dim gy = CDbl(imagem((y + 1) * largura + x)) - imagem((y - 1) * largura + x)
+                        gxx += gx * gx
+                        gyy += gy * gy
+                        gxy += gx * gy
                     Next
                 Next
-                template.Add(CByte(If(n = 0, 0, soma \ n)))
+                Dim direcao = (Math.Atan2(2 * gxy, gxx - gyy) / 2 + Math.PI / 2) / Math.PI
+                template.Add(CByte(Math.Min(255, Math.Floor(direcao * 256))))
             Next
         Next
         Return New JObject From {{"quality", qualidade}, {"template", Convert.ToBase64String(template.ToArray())}}
     End Function
 
     ''' <summary>
-    ''' Three templates come from the same finger when they have the same size and differ, cell by
-    ''' cell, by 20 grey levels or less on average; the answer then holds them joined (cell means).
+    ''' Three templates come from the same finger when they have the same size and their ridge
+    ''' directions differ, cell by cell, by 20 steps or less on average; the answer then holds them
+    ''' joined (the middle direction of each cell).
     ''' </summary>
     Public Shared Function CompararTemplates(corpo As Byte(), tamanhos As Integer()) As JObject
         Dim templates As New List(Of Byte())
@@ -290,10 +296,11 @@ Public Class Servidor
             templates.Add(corpo.Skip(inicio).Take(tamanho).ToArray())
             inicio += tamanho
         Next
+        Dim distancia = Function(a As Byte, b As Byte) Math.Min(Math.Abs(CInt(a) - b), 256 - Math.Abs(CInt(a) - b))
         Dim mesmoDedo = templates.All(Function(t) t.Length = templates(0).Length AndAlso t.Length > 6) AndAlso
-            templates.All(Function(t) Enumerable.Range(6, t.Length - 6).Average(Function(i) Math.Abs(CInt(t(i)) - templates(0)(i))) <= 20)
+            templates.All(Function(t) Enumerable.Range(6, t.Length - 6).Average(Function(i) distancia(t(i), templates(0)(i))) <= 20)
         If Not mesmoDedo Then Throw New ErroTerminal(400, 1, "Different fingerprints")
-        Dim juntado = Enumerable.Range(0, templates(0).Length).Select(Function(i) If(i < 6, templates(0)(i), CByte(templates.Average(Function(t) CInt(t(i)))))).ToArray()
+        Dim juntado = Enumerable.Range(0, templates(0).Length).Select(Function(i) templates.Select(Function(t) t(i)).OrderBy(Function(b) b).ElementAt(1)).ToArray()
         Return New JObject From {{"template", Convert.ToBase64String(juntado)}}
     End Function
 

@@ -1,0 +1,67 @@
+Imports IDAccess
+
+''' <summary>
+''' Fingerprint enrolment (caddig: Incluir, Alterar) through Comunicacao as the screen calls it:
+''' the reader stand-in reads the finger image that FTRSCAN_IMAGE names.
+''' </summary>
+Public Class CapturaTests
+    Inherits TerminalTeste
+
+    ''' <summary>
+    ''' A finger image: ridges as a sine wave across the image, at an angle, 8 px apart.
+    ''' </summary>
+    Private Function Dedo(nome As String, angulo As Double, contraste As Integer) As String
+        Dim caminho = Pasta & nome & ".pgm"
+        Dim largura = 120, altura = 160
+        Dim pixels(largura * altura - 1) As Byte
+        For y = 0 To altura - 1
+            For x = 0 To largura - 1
+                pixels(y * largura + x) = CByte(128 + contraste * Math.Sin((x * Math.Cos(angulo) + y * Math.Sin(angulo)) * 2 * Math.PI / 8 + y * y / 900.0))
+            Next
+        Next
+        Using arquivo = IO.File.Create(caminho)
+            Dim cabecalho = Text.Encoding.ASCII.GetBytes($"P5 {largura} {altura} 255" & vbLf)
+            arquivo.Write(cabecalho, 0, cabecalho.Length)
+            arquivo.Write(pixels, 0, pixels.Length)
+        End Using
+        Return caminho
+    End Function
+
+    Private Function Capturar(imagem As String, ByRef bitmap As Bitmap) As Comunicacao.ResultadoTemplate
+        Environment.SetEnvironmentVariable("FTRSCAN_IMAGE", imagem)
+        Dim template As Comunicacao.ResultadoTemplate = Nothing
+        Dim retorno = Com.CapturarDigital(Dados, template, bitmap)
+        Assert.False(retorno.Erro, retorno.MsgErro)
+        Return template
+    End Function
+
+    <Fact>
+    Public Sub Tres_capturas_do_mesmo_dedo_sao_aceitas()
+        Dim imagem = Dedo("polegar", 0.3, 120)
+        Dim bitmap As Bitmap = Nothing
+        Dim templates As New List(Of Byte())
+        For i = 1 To 3
+            Dim resultado = Capturar(imagem, bitmap)
+            Assert.True(resultado.Qualidade >= 50)
+            templates.Add(Convert.FromBase64String(resultado.Template))
+        Next
+        Assert.Equal(New Size(120, 160), bitmap.Size)
+        Assert.False(Com.MergeTemplate(Dados, templates).Erro)
+    End Sub
+
+    <Fact>
+    Public Sub Dedos_diferentes_imagem_fraca_e_sem_imagem_sao_recusados()
+        Dim bitmap As Bitmap = Nothing
+        Dim templates = {Capturar(Dedo("a", 0.3, 120), bitmap), Capturar(Dedo("b", 1.4, 120), bitmap), Capturar(Dedo("c", 0.3, 120), bitmap)}
+        Dim retorno = Com.MergeTemplate(Dados, templates.Select(Function(t) Convert.FromBase64String(t.Template)).ToList())
+        Assert.True(retorno.Erro)
+        Assert.Equal("Digitais informadas são diferentes.", retorno.MsgErro)
+
+        Assert.True(Capturar(Dedo("fraca", 0.3, 10), bitmap).Qualidade < 50)
+
+        Environment.SetEnvironmentVariable("FTRSCAN_IMAGE", Pasta & "nenhuma.pgm")
+        retorno = Com.CapturarDigital(Dados, Nothing, bitmap)
+        Assert.Equal("Não foi possível capturar digital.", retorno.MsgErro)
+    End Sub
+
+End Class
