@@ -4,7 +4,7 @@
 set -u
 cd "$(dirname "$0")"
 dotnet build tests/Tests.vbproj -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
-for saida in 002_IDAccess/src tests; do
+for saida in 002_IDAccess/src 001_RepIDX/src tests; do
   gcc -shared -fPIC -o "$saida/bin/Debug/net48/libftrScanAPI.so" stubs/ftrScanAPI/ftrScanAPI.c || exit 1
 done
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"

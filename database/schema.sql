@@ -35,3 +35,28 @@ CREATE TABLE IF NOT EXISTS configs (
   nome VARCHAR(60) PRIMARY KEY,
   valor VARCHAR(255)
 );
+
+-- RepIDX: the clock's settings, one row per equipment, and the companies tied to each equipment.
+CREATE TABLE IF NOT EXISTS equipamentos_rep (
+  equipamento INT PRIMARY KEY,
+  ip VARCHAR(100),
+  porta INT NOT NULL DEFAULT 443,
+  chave_comunicacao INT UNSIGNED NOT NULL DEFAULT 1,
+  verao_inicio DATE,
+  verao_fim DATE,
+  comunicacao_usb BOOLEAN NOT NULL DEFAULT 0,
+  barras_digitos DECIMAL(4,0) NOT NULL DEFAULT 10,
+  usuario VARCHAR(50),
+  senha VARCHAR(50),
+  numero_provisorio INT NOT NULL DEFAULT 0,
+  nsr INT NOT NULL DEFAULT 0,
+  tipo_formato_rfid INT NOT NULL DEFAULT 0,
+  bloquear_teclado BOOLEAN NOT NULL DEFAULT 0,
+  tipo_biometria INT NOT NULL DEFAULT 0
+);
+
+CREATE TABLE IF NOT EXISTS equipamentos_empresas (
+  equipamento INT NOT NULL,
+  empresa_id INT NOT NULL,
+  PRIMARY KEY (equipamento, empresa_id)
+);

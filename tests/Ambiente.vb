@@ -12,7 +12,7 @@ Public Module Ambiente
     End Function
 
     Public Sub LimparBanco()
-        For Each tabela In {"funcionarios_digitais", "funcionarios", "configs"}
+        For Each tabela In {"funcionarios_digitais", "funcionarios", "configs", "equipamentos_rep", "equipamentos_empresas"}
             Dim conn = Conexao()
             conn.Inicia_Delete(tabela)
             conn.Atualiza()
@@ -62,6 +62,15 @@ Public Module Ambiente
 
     Public Sub EscreverArquivo(caminho As String, ParamArray linhas As String())
         File.WriteAllLines(caminho, linhas, Text.Encoding.Default)
+    End Sub
+
+    Public Sub Inserir(tabela As String, ParamArray campos As Object())
+        Dim conn = Conexao()
+        conn.Inicia_Insert(tabela)
+        For i = 0 To campos.Length - 1 Step 2
+            conn.Insere_Campo(CStr(campos(i)), campos(i + 1), Secullum.DBA.TiposCampos.CARACTERE)
+        Next
+        conn.Atualiza()
     End Sub
 
 End Module

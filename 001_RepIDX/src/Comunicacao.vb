@@ -1454,9 +1454,9 @@ Public Class Comunicacao
 
         Dim tipoNProvisorio As NProvisorio = CType(Me.Configuracao.NumeroProvisorio, NProvisorio)
         Select Case tipoNProvisorio
-            Case NProvisorio.EnviarComoBarras
+            Case Comunicacao.NProvisorio.EnviarComoBarras
                 codBarras = FormatarBarras(nProvisorio)
-            Case NProvisorio.EnviarComoRFID
+            Case Comunicacao.NProvisorio.EnviarComoRFID
                 numeroLidoRfid = Me.RetornarNumeroLidoRfId(nProvisorio)
         End Select
 

@@ -10,6 +10,7 @@ Public Class Servidor
 
     Private ReadOnly m_login As String
     Private ReadOnly m_senha As String
+    Private ReadOnly m_chave As String
     Private ReadOnly m_objetos As New Dictionary(Of String, List(Of JObject))
     Private ReadOnly m_faces As New SortedDictionary(Of Long, JObject)
     Private ReadOnly m_sessoes As New HashSet(Of String)
@@ -17,6 +18,11 @@ Public Class Servidor
     Private m_rede As JObject
     Private m_diferencaRelogio As TimeSpan
     Private m_ouvinte As HttpListener
+
+    ''' <summary>
+    ''' The firmware version it reports: an iDClass's whose status the programs read as JSON.
+    ''' </summary>
+    Public Property Versao As String = "318 - 618"
 
     ''' <summary>
     ''' An error answer: an HTTP status other than 200 with {"code":…,"error":…}.
@@ -32,9 +38,13 @@ Public Class Servidor
         End Sub
     End Class
 
-    Public Sub New(login As String, senha As String)
+    ''' <summary>
+    ''' login and senha open a session, as does chave, the communication key of a REP iDX clock.
+    ''' </summary>
+    Public Sub New(login As String, senha As String, Optional chave As String = "1")
         m_login = login
         m_senha = senha
+        m_chave = chave
     End Sub
 
     Public Sub Carregar(json As String)
@@ -109,7 +119,7 @@ Public Class Servidor
         Dim pedido As JObject = If(corpo.Length > 0 AndAlso acao <> "template_extract.fcgi" AndAlso acao <> "template_match.fcgi", JObject.Parse(Encoding.UTF8.GetString(corpo)), New JObject)
 
         If acao = "login.fcgi" Then
-            If CStr(pedido("login")) <> m_login OrElse CStr(pedido("password")) <> m_senha Then Throw New ErroTerminal(401, 1, "Invalid login or password")
+            If If(pedido("key") Is Nothing, CStr(pedido("login")) <> m_login OrElse CStr(pedido("password")) <> m_senha, CStr(pedido("key")) <> m_chave) Then Throw New ErroTerminal(401, 1, "Invalid login or password")
             Dim sessao = Guid.NewGuid().ToString("N")
             m_sessoes.Add(sessao)
             Return New JObject From {{"session", sessao}}
@@ -127,7 +137,9 @@ Public Class Servidor
                 Return New JObject From {
                     {"uptime", New JObject From {{"days", ligado.Days}, {"hours", ligado.Hours}, {"minutes", ligado.Minutes}, {"seconds", ligado.Seconds}}},
                     {"time", New DateTimeOffset(Now + m_diferencaRelogio).ToUnixTimeSeconds()},
-                    {"network", m_rede}, {"serial", "0000000001"}, {"version", "1.0"}, {"online", True}}
+                    {"network", m_rede}, {"serial", "0000000001"}, {"version", Versao}, {"online", True}}
+            Case "get_system_information.fcgi"
+                Return InformacoesRelogio()
             Case "set_system_time.fcgi"
                 m_diferencaRelogio = New Date(CInt(pedido("year")), CInt(pedido("month")), CInt(pedido("day")), CInt(pedido("hour")), CInt(pedido("minute")), CInt(pedido("second"))) - Now
             Case "create_objects.fcgi"
@@ -173,6 +185,26 @@ Public Class Servidor
                 Throw New ErroTerminal(404, 1, "Not found: " & acao)
         End Select
         Return New JObject
+    End Function
+
+    ''' <summary>
+    ''' A time clock's status: its counters come from its rep_config object (paper in tenths of a
+    ''' metre), with a full 300 m roll when it has none; low paper is said only under a tenth left.
+    ''' </summary>
+    Private Function InformacoesRelogio() As JObject
+        Dim relogio As New JObject From {{"coil_size", 3000}, {"coil_left", 3000}, {"cuts", 0}, {"paper_total", 0}, {"facial", False}}
+        For Each configuracao In Objetos("rep_config")
+            relogio.Merge(configuracao)
+        Next
+        Dim ligado = CLng((Now - m_inicio).TotalHours)
+        Dim restante = CInt(relogio("coil_left"))
+        Dim informacoes As New JObject From {
+            {"Serial", "0000000001"}, {"UserCount", Objetos("rep_users").Count}, {"TemplateCount", Objetos("rep_templates").Count},
+            {"Ticks", ligado}, {"UpTime", ligado}, {"CoilSize", relogio("coil_size")}, {"CoilPaper", restante},
+            {"TotalPaper", relogio("paper_total")}, {"Cuts", relogio("cuts")}, {"PaperOK", restante > 0}, {"UsoMemory", 0}, {"UsoMRP", 0},
+            {"LastNSR", If(Objetos("rep_afd").Count = 0, 0L, Objetos("rep_afd").Max(Function(r) CLng(r("id"))))}, {"Facial", relogio("facial")}}
+        If restante < CInt(relogio("coil_size")) \ 10 Then informacoes("LowPaper") = True
+        Return informacoes
     End Function
 
     Private Function Criar(nome As String, valores As IEnumerable(Of JObject)) As JObject
