@@ -73,4 +73,23 @@ Public Module Ambiente
         conn.Atualiza()
     End Sub
 
+    ''' <summary>
+    ''' A finger image in binary PGM: ridges as a sine wave across it, at an angle, 8 px apart.
+    ''' </summary>
+    Public Function ImagemDedo(caminho As String, angulo As Double, contraste As Integer) As String
+        Dim largura = 120, altura = 160
+        Dim pixels(largura * altura - 1) As Byte
+        For y = 0 To altura - 1
+            For x = 0 To largura - 1
+                pixels(y * largura + x) = CByte(128 + contraste * Math.Sin((x * Math.Cos(angulo) + y * Math.Sin(angulo)) * 2 * Math.PI / 8 + y * y / 900.0))
+            Next
+        Next
+        Using arquivo = File.Create(caminho)
+            Dim cabecalho = Text.Encoding.ASCII.GetBytes($"P5 {largura} {altura} 255" & vbLf)
+            arquivo.Write(cabecalho, 0, cabecalho.Length)
+            arquivo.Write(pixels, 0, pixels.Length)
+        End Using
+        Return caminho
+    End Function
+
 End Module

@@ -7,24 +7,8 @@ Imports IDAccess
 Public Class CapturaTests
     Inherits TerminalTeste
 
-    ''' <summary>
-    ''' A finger image: ridges as a sine wave across the image, at an angle, 8 px apart.
-    ''' </summary>
     Private Function Dedo(nome As String, angulo As Double, contraste As Integer) As String
-        Dim caminho = Pasta & nome & ".pgm"
-        Dim largura = 120, altura = 160
-        Dim pixels(largura * altura - 1) As Byte
-        For y = 0 To altura - 1
-            For x = 0 To largura - 1
-                pixels(y * largura + x) = CByte(128 + contraste * Math.Sin((x * Math.Cos(angulo) + y * Math.Sin(angulo)) * 2 * Math.PI / 8 + y * y / 900.0))
-            Next
-        Next
-        Using arquivo = IO.File.Create(caminho)
-            Dim cabecalho = Text.Encoding.ASCII.GetBytes($"P5 {largura} {altura} 255" & vbLf)
-            arquivo.Write(cabecalho, 0, cabecalho.Length)
-            arquivo.Write(pixels, 0, pixels.Length)
-        End Using
-        Return caminho
+        Return ImagemDedo(Pasta & nome & ".pgm", angulo, contraste)
     End Function
 
     Private Function Capturar(imagem As String, ByRef bitmap As Bitmap) As Comunicacao.ResultadoTemplate
