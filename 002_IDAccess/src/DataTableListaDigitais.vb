@@ -10,7 +10,8 @@ Public Class DataTableListaDigitais
         Columns.Add("pis", GetType(String))
         Columns.Add("nome", GetType(String))
         Columns.Add("template_codigo", GetType(String))
-        Columns.Add("template", GetType(Byte()))
+        ' Holds Byte(); typed Object because Mono's grid makes no column for an array.
+        Columns.Add("template", GetType(Object))
         Columns.Add("dedo", GetType(String))
         Columns.Add("master", GetType(Boolean))
         Columns.Add("estado", GetType(Byte))

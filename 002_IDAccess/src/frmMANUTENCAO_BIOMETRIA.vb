@@ -431,13 +431,14 @@ Finalizar:
     Private Sub dgvDIGITAIS_EQUIPAMENTO_CellClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvDIGITAIS_EQUIPAMENTO.CellClick
 
         ' Clicking a row selects every row with the same n_identificador and deselects the rest.
-        AgruparLista(dgvDIGITAIS_EQUIPAMENTO, e.RowIndex)
+        ' Deferred, because Mono's grid sets its own selection after CellClick.
+        BeginInvoke(Sub() AgruparLista(dgvDIGITAIS_EQUIPAMENTO, e.RowIndex))
 
     End Sub
 
     Private Sub dgvDIGITAIS_SISTEMA_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvDIGITAIS_SISTEMA.CellClick
 
-        AgruparLista(dgvDIGITAIS_SISTEMA, e.RowIndex)
+        BeginInvoke(Sub() AgruparLista(dgvDIGITAIS_SISTEMA, e.RowIndex))
 
     End Sub
 
@@ -627,9 +628,7 @@ Finalizar:
 
         ' Ordena por nome
         lista.DefaultView.Sort = ("nome" & " asc")
-        ' The DataSource is bound before dedoLetra is added. The grid shows the new column through
-        ' the binding, and rows appear in DefaultView order (by nome), not in lista.Rows order.
-        dgvDIGITAIS_EQUIPAMENTO.DataSource = lista
+        ' Rows appear in DefaultView order (by nome), not in lista.Rows order.
 
         'Adiciona a coluna do template
         lista.Columns.Add("dedoLetra", GetType(String))
@@ -641,6 +640,9 @@ Finalizar:
             ' Same rule as the system grid: 10 is "Face", 1 is "A", 2 is "B", and so on.
             linha.Item("dedoLetra") = If(valorDedo = 10, m_traducao.TraduzPalavra("Face", False, False), CStr(Chr(64 + valorDedo)))
         Next
+
+        ' Mono's grid shows no column added after binding, so the list is bound once dedoLetra is filled.
+        dgvDIGITAIS_EQUIPAMENTO.DataSource = lista
 
         ' campos que serão ocultados da tela
         dgvDIGITAIS_EQUIPAMENTO.Columns("funcionario_id").Visible = False
