@@ -23,6 +23,25 @@ Public Class ComunicacaoTests
     End Sub
 
     <Fact>
+    Public Sub Config_carrega_confere_e_salva_no_Concluir()
+        EscreverArquivo(Pasta & "000001.cfg", "127.0.0.1", "8080", "255.0.0.0", "127.0.0.1", "admin", "admin", "True")
+        modPRINCIPAL.m_silence = True
+        Using tela As New frmCONFIG
+            tela.Show()
+            Assert.Equal("8080", tela.txtPORTA.Text)
+            Assert.True(tela.chkPERMITIR_NUMERO_PROVISORIO_COM_VIRGULA.Checked)
+            tela.txtPORTA.Text = "80a"
+            tela.btnCONCLUIR.PerformClick()
+            Assert.Contains("O campo Porta deve conter somente números", File.ReadAllText(Pasta & "log.txt"))
+            tela.txtPORTA.Text = "9090"
+            tela.txtULTIMO_REGISTRO_LIDO.Text = "15"
+            tela.btnCONCLUIR.PerformClick()
+        End Using
+        Assert.Equal("9090", File.ReadAllLines(Pasta & "000001.cfg")(1))
+        Assert.Equal("15", modPRINCIPAL.RetornaUltimoNSR())
+    End Sub
+
+    <Fact>
     Public Sub DataHora_e_login_recusado()
         Assert.False(Com.EnviarDataHora(Dados).Erro)
 
