@@ -36,6 +36,22 @@ Public Class RepDigitaisTests
     End Sub
 
     <Fact>
+    Public Sub Cancelar_interrompe_a_lista()
+        For pis = 1 To 500
+            NoRelogio("rep_users").Add(New Newtonsoft.Json.Linq.JObject From {{"id", pis}, {"name", "P" & pis}, {"code", pis}, {"password", ""}, {"barcode", ""}, {"rfid", 0}, {"priv", 0}})
+            NoRelogio("rep_templates").Add(New Newtonsoft.Json.Linq.JObject From {{"id", pis}, {"pis", pis}, {"template", Template}})
+        Next
+        Dim lista As New DataTable
+        Dim listagem = Threading.Tasks.Task.Run(Function() Com.ListarDigitais(lista))
+        While lista.Rows.Count = 0 AndAlso Not listagem.IsCompleted
+            Threading.Thread.Sleep(5)
+        End While
+        Com.Cancelar()
+        Assert.False(listagem.Result.Erro)
+        Assert.InRange(lista.Rows.Count, 1, 499)
+    End Sub
+
+    <Fact>
     Public Sub Faces_no_iDClass_facial()
         modPRINCIPAL.EhModeloRepiDClass = True
         Carregar("{'rep_config':[{'id':1,'facial':true}]}")
