@@ -1,4 +1,3 @@
-Imports System.Configuration
 Imports MySqlConnector
 Imports Secullum.DBA
 
@@ -62,7 +61,7 @@ Partial Public Class BancoDeDados
 
     Public Function Consultar(sql As String, equipamento As Integer) As DataTable
         Dim tabela As New DataTable
-        Using conexao As New MySqlConnection(ConfigurationManager.ConnectionStrings("BancoDeDados").ConnectionString),
+        Using conexao As New MySqlConnection(StringConexao),
               comando As New MySqlCommand(sql, conexao), adaptador As New MySqlDataAdapter(comando)
             comando.Parameters.AddWithValue("@equipamento", equipamento)
             adaptador.Fill(tabela)

@@ -6,8 +6,14 @@ Imports System.Configuration
 ''' </summary>
 Public Class BancoDeDados
 
+    Public Shared ReadOnly Property StringConexao As String
+        Get
+            Return ConfigurationManager.ConnectionStrings("BancoDeDados").ConnectionString
+        End Get
+    End Property
+
     Public Function RetornaConexao() As Secullum.DBA.IDBConnection
-        Return New Secullum.DBA.ConexaoMySql(ConfigurationManager.ConnectionStrings("BancoDeDados").ConnectionString)
+        Return New Secullum.DBA.ConexaoMySql(StringConexao)
     End Function
 
     Public Function RetornaTabela(sql As String) As DataTable
