@@ -67,10 +67,13 @@ Public Class RepDigitaisTests
         Assert.False(Com.ListarFaces(lista).Erro)
         Assert.Equal({"12345678901", "JOSE", "Face", foto}, lista.Rows(0).ItemArray.Select(Function(v) v.ToString()))
 
-        Assert.False(Com.ReceberFaces(New List(Of (documento As String, codigoBase64 As String)) From {("12345678901", "")}).Erro)
-        Dim face = Digitais().Rows.Cast(Of DataRow).Single()
-        Assert.Equal(FuncionariosDigitais.BIOMETRIA_FACIAL, CInt(face("tipo_biometria")))
-        Assert.Equal(New Byte() {1, 2, 3, 4}, CType(face("template"), Byte()))
+        ' The first entry's image is fetched from the clock; the second brings its own.
+        IncluirFuncionario("CARLA", "102", pis:="23456789012")
+        Dim lidas As New List(Of (documento As String, codigoBase64 As String)) From {("12345678901", ""), ("23456789012", Convert.ToBase64String({5, 6}))}
+        Assert.False(Com.ReceberFaces(lidas).Erro)
+        Dim faces = Digitais().Rows.Cast(Of DataRow)
+        Assert.All(faces, Sub(face) Assert.Equal(FuncionariosDigitais.BIOMETRIA_FACIAL, CInt(face("tipo_biometria"))))
+        Assert.Equal({New Byte() {1, 2, 3, 4}, New Byte() {5, 6}}, faces.Select(Function(face) CType(face("template"), Byte())))
 
         Assert.False(Com.ApagarFaces(New List(Of String) From {"12345678901"}).Erro)
         Assert.Empty(NoRelogio("rep_faces"))

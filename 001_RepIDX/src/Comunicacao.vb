@@ -934,7 +934,6 @@ Public Class Comunicacao
     Public Function ReceberFaces(listaFacesReceber As List(Of (documento As String, codigoBase64 As String))) As RetornoComunicacao
         Dim templatesTable As New DataTable
         Dim retornoFuncao As New RetornoComunicacao
-        Dim imagemBase64 As String = ""
 
         templatesTable.Columns.Add("documento", GetType(String))
         templatesTable.Columns.Add("template", GetType(Byte()))
@@ -946,6 +945,7 @@ Public Class Comunicacao
 
             For i As Integer = 0 To listaFacesReceber.Count - 1
                 If m_cancelar Then Exit For
+                Dim imagemBase64 As String = ""
 
                 ' Entries without an image are fetched from the device, which needs a connection
                 ' for each fetch.
