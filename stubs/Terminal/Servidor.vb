@@ -223,14 +223,15 @@ Public Class Servidor
     End Function
 
     ''' <summary>
-    ''' Removing users also removes what hangs on them: their cards, templates, rules and faces.
+    ''' Removing users also removes what hangs on them: their cards, templates, rules and faces. Their
+    ''' access logs stay, as a terminal keeps them.
     ''' </summary>
     Private Function Apagar(nome As String, pedido As JObject) As Integer
         Dim apagados = Selecionar(nome, pedido)
         Objetos(nome).RemoveAll(Function(o) apagados.Contains(o))
         If nome = "users" Then
             Dim usuarios = apagados.Select(Function(o) CLng(o("id"))).ToList()
-            For Each lista In m_objetos.Values
+            For Each lista In m_objetos.Where(Function(o) o.Key <> "access_logs").Select(Function(o) o.Value)
                 lista.RemoveAll(Function(o) o("user_id") IsNot Nothing AndAlso usuarios.Contains(CLng(o("user_id"))))
             Next
             usuarios.ForEach(Sub(id) m_faces.Remove(id))
