@@ -4,6 +4,7 @@ Imports System.Globalization
 Imports System.Net
 Imports System.Security.Cryptography
 Imports System.Text
+Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 
 Public Class Servidor
@@ -149,7 +150,7 @@ Public Class Servidor
                 Return New JObject From {{nome, New JArray(Selecionar(nome, pedido))}}
             Case "modify_objects.fcgi"
                 Dim alterados = Selecionar(CStr(pedido("object")), pedido)
-                alterados.ForEach(Sub(o) o.Merge(pedido("values")))
+                alterados.ForEach(Sub(o) o.Merge(pedido("values"), New JsonMergeSettings With {.MergeNullValueHandling = MergeNullValueHandling.Merge}))
                 Return New JObject From {{"changes", alterados.Count}}
             Case "destroy_objects.fcgi"
                 Return New JObject From {{"changes", Apagar(CStr(pedido("object")), pedido)}}
