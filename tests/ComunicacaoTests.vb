@@ -91,7 +91,7 @@ Public Class ComunicacaoTests
     <InlineData("101", "99999999999999999999999", True, "Número provisório inválido..")>
     Public Sub Funcionarios_identificador_e_provisorio_recusados(identificador As String, provisorio As String, usarProvisorio As Boolean, mensagem As String)
         Dados.UsarNumeroProvisorio = usarProvisorio
-        EscreverArquivo(Pasta & "fun_sai.txt", identificador.PadLeft(20) & "    " & "JOAO".PadRight(50) & "1".PadRight(20) & "N 000000   " & provisorio)
+        EscreverFuncionarios(LinhaFuncionario(identificador, "JOAO", "1", provisorio:=provisorio))
         Dim retorno = Com.EnviarFuncionarios(Dados)
         Assert.True(retorno.Erro)
         Assert.Equal(mensagem, retorno.MsgErro)
