@@ -9,8 +9,9 @@ Public Class RepFuncionariosTests
 
     <Fact>
     Public Sub Enviar_ao_relogio_com_exclusoes()
-        EscreverFuncionarios(LinhaFuncionario("101", "JOSÉ", "12345678901", "S", senha:="1234"), LinhaFuncionario("102", "MARIA", "10987654321"))
+        EscreverFuncionarios(LinhaFuncionario("101", "JOSÉ", "12345678901", "S", senha:="1234"), LinhaFuncionario("102".PadLeft(20), "MARIA", "10987654321"))
         Assert.False(Com.EnviarFuncionarios().Erro)
+        Assert.Equal(102, CInt(NoRelogio("rep_users").Single(Function(u) CLng(u("id")) = 10987654321)("rfid")))
         Dim jose = NoRelogio("rep_users").Single(Function(u) CLng(u("id")) = 12345678901)
         Assert.Equal("JOSE", CStr(jose("name")))
         Assert.Equal(101, CInt(jose("code")))

@@ -565,7 +565,9 @@ Public Class Comunicacao
                         End If
 
                         'Tratativa do N. Prov
-                        Dim numeroLidoRfid As UInteger = Me.RetornarNumeroLidoRfId(vNumeroCarta)
+                        ' Padded to 20 like the provisional number below, so a card number of
+                        ' fewer than 8 digits still has an 8-digit tail.
+                        Dim numeroLidoRfid As UInteger = Me.RetornarNumeroLidoRfId(vNumeroCarta.PadLeft(20, "0"c))
 
                         Dim tipoNProvisorio As NProvisorio = CType(Me.Configuracao.NumeroProvisorio, NProvisorio)
                         ' Padding to 20 gives RetornarNumeroLidoRfId its 8-digit tail and
