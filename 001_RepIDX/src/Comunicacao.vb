@@ -662,14 +662,18 @@ Public Class Comunicacao
                 Dim FileWriter2 As New FileStream(dispositivo + "digitais.dat", FileMode.Create)
                 Dim Writer As New BinaryWriter(FileWriter2)
 
-                RepCidUsbUserManagement.GravarDados(listaCidUsuarios, WriterUsu, Writer)
+                ' Closed and deleted in Finally, so a failed write leaves no file on the drive
+                ' locked.
+                Try
+                    RepCidUsbUserManagement.GravarDados(listaCidUsuarios, WriterUsu, Writer)
+                Finally
+                    WriterUsu.Close()
 
-                WriterUsu.Close()
-
-                Writer.Close()
-                ' digitais.dat is written by GravarDados and then deleted, so only usuarios.dat is
-                ' left on the drive.
-                File.Delete(dispositivo + "digitais.dat")
+                    Writer.Close()
+                    ' digitais.dat is written by GravarDados and then deleted, so only usuarios.dat is
+                    ' left on the drive.
+                    File.Delete(dispositivo + "digitais.dat")
+                End Try
             End If
 
             ' Overwritten on every run. It is also written after a cancel, so it then holds only
@@ -1303,8 +1307,6 @@ Public Class Comunicacao
                 If modPRINCIPAL.EhModeloRepiDClass Then
                     qualidade = Controlid.RestJSON.LastQuality
                 End If
-
-                If m_comRepIDX IsNot Nothing Then m_comRepIDX.Desconectar()
             End If
 
 
@@ -1312,6 +1314,9 @@ Public Class Comunicacao
             retorno.MsgErro = "Houve um erro ao capturar digital" & vbNewLine & vbNewLine & "Mensagem: " & ex.Message
             retorno.Erro = True
             GravaErro(ex)
+        Finally
+            ' Also after a failed capture or extraction, which return early.
+            If m_comRepIDX IsNot Nothing Then m_comRepIDX.Desconectar()
         End Try
         Return retorno
     End Function

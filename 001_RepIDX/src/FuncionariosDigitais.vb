@@ -294,7 +294,7 @@ Public Class FuncionariosDigitais
     ''' The duplicate check uses code and employee only, for any finger or type. FuncionarioID 0 and
     ''' Qualidade 0 leave their columns unset, and Master is never written.
     ''' </summary>
-    Public Function IncluirDigital(ByVal DadosDigital As DadosDigital) As ResultadoGravacaoDigital
+    Public Function IncluirDigital(ByRef DadosDigital As DadosDigital) As ResultadoGravacaoDigital
 
         Try
 
