@@ -21,10 +21,12 @@ Public Class FuncionariosDigitaisTests
 
     <Fact>
     Public Sub IncluirDigital_grava_e_recusa_o_mesmo_dedo()
-        Assert.Equal(FuncionariosDigitais.ResultadoGravacaoDigital.OK, m_digitais.IncluirDigital(Nova(1, "AAAA")))
+        Dim digital = Nova(1, "AAAA")
+        Assert.Equal(FuncionariosDigitais.ResultadoGravacaoDigital.OK, m_digitais.IncluirDigital(digital))
         Assert.Equal(FuncionariosDigitais.ResultadoGravacaoDigital.DigitalJaExiste, m_digitais.IncluirDigital(Nova(1, "BBBB")))
 
         Dim linha = Digitais().Rows.Cast(Of DataRow).Single()
+        Assert.Equal(CInt(linha("id")), digital.ID)
         Assert.Equal("101 - 1", linha("template_codigo"))
         Assert.Equal(CInt(Comunicacao.enumTipoBiometria.Digital_10X), CInt(linha("tipo_biometria")))
         Assert.Equal(80, CInt(linha("template_qualidade")))

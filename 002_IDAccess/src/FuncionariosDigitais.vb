@@ -164,7 +164,7 @@ Public Class FuncionariosDigitais
             Throw
         End Try
     End Function
-    Function IncluirDigital(DadosDigital As stDigital) As ResultadoGravacaoDigital
+    Function IncluirDigital(ByRef DadosDigital As stDigital) As ResultadoGravacaoDigital
         Try
             Dim Banco As New BancoDeDados
             Dim Conexao As IDBConnection = Banco.RetornaConexao
