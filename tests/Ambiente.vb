@@ -64,6 +64,18 @@ Public Module Ambiente
         File.WriteAllLines(caminho, linhas, Text.Encoding.Default)
     End Sub
 
+    ''' <summary>
+    ''' Clicks the button as soon as the screen pumps messages, as a user cancelling a running call.
+    ''' </summary>
+    Public Sub ClicarLogo(botao As Button)
+        Dim relogio As New Timer With {.Interval = 1}
+        AddHandler relogio.Tick, Sub()
+                                     relogio.Stop()
+                                     botao.PerformClick()
+                                 End Sub
+        relogio.Start()
+    End Sub
+
     Public Sub Inserir(tabela As String, ParamArray campos As Object())
         Dim conn = Conexao()
         conn.Inicia_Insert(tabela)

@@ -121,6 +121,23 @@ Public Class ComunicacaoTests
     End Sub
 
     <Fact>
+    Public Sub Env_cancelado_devolve_os_links_so_quando_o_envio_acaba()
+        EscreverArquivo(Pasta & "000001.cfg", "127.0.0.1", CStr(Dados.Porta), "255.0.0.0", "127.0.0.1", "admin", "admin", "False")
+        EscreverFuncionarios(Enumerable.Range(1, 1000).Select(Function(i) LinhaFuncionario(CStr(i), "PESSOA", CStr(i))).ToArray())
+        Using tela As New frmENVIAR
+            tela.Show()
+            modPRINCIPAL.m_silence = True
+            ClicarLogo(tela.btnCANCELAR_COMU)
+            GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                Invoke(tela.lnkFUNCIONARIOS, {New LinkLabelLinkClickedEventArgs(tela.lnkFUNCIONARIOS.Links(0))})
+            Assert.True(tela.lnkFUNCIONARIOS.Enabled)
+            Assert.True(File.Exists(Pasta & "envio_ok.txt"))
+            Assert.Equal(1000, NoTerminal("users").Count)
+        End Using
+        Assert.False(File.Exists(Pasta & "log.txt"))
+    End Sub
+
+    <Fact>
     Public Sub Registros_depois_do_ultimo_numero_e_numero_avancado()
         Terminal.Carregar("{""access_logs"":[{""id"":4,""time"":1765800000,""user_id"":101},{""id"":5,""time"":1765803600,""user_id"":0},{""id"":6,""time"":1765807200,""user_id"":102}]}")
         Dados.UltimoIdRegistrosOffline = 4

@@ -49,9 +49,10 @@ Public Class frmENVIAR
         Dim threadENV As New Thread(AddressOf EnviarDataHora)
         threadENV.Start()
 
-        ' Pumps messages every 50 ms so the Cancel button can be clicked. Cancelling only ends
-        ' this wait; the worker thread keeps running and can still overwrite m_ret afterwards.
-        While threadENV.IsAlive AndAlso Not m_cancelou
+        ' Pumps messages every 50 ms so the Cancel button can be clicked. Cancelling only drops
+        ' the message: the wait goes on while the worker thread still uses m_objCOM and m_ret, so
+        ' the links come back only when no send is running.
+        While threadENV.IsAlive
             Threading.Thread.Sleep(50)
             System.Windows.Forms.Application.DoEvents()
         End While
@@ -65,7 +66,7 @@ Public Class frmENVIAR
         End If
 
         Call HabilitaLinks(True)
-        ' Reset so the next send does not stop waiting at once.
+        ' Reset so the next send shows its message.
         m_cancelou = False
 
     End Sub
@@ -76,7 +77,7 @@ Public Class frmENVIAR
         Dim threadENV As New Thread(AddressOf EnviarFuncionarios)
         threadENV.Start()
 
-        While threadENV.IsAlive AndAlso Not m_cancelou
+        While threadENV.IsAlive
             Threading.Thread.Sleep(50)
             System.Windows.Forms.Application.DoEvents()
         End While
