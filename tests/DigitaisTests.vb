@@ -33,15 +33,15 @@ Public Class DigitaisTests
         Return tabela
     End Function
 
-    Private Sub GravarNoBanco(codigo As String, dedo As Integer, template As Byte())
-        m_digitais.IncluirDigital(New FuncionariosDigitais.stDigital With {.FuncionarioID = m_joao, .TemplateCodigo = codigo,
+    Private Sub GravarNoBanco(funcionario As Integer, codigo As String, dedo As Integer, template As Byte())
+        m_digitais.IncluirDigital(New FuncionariosDigitais.stDigital With {.FuncionarioID = funcionario, .TemplateCodigo = codigo,
             .Dedo = CType(dedo, FuncionariosDigitais.TiposDeDedos), .Template = template, .Qualidade = 90})
     End Sub
 
     <Fact>
     Public Sub Mandig_envia_lista_recebe_e_apaga_digitais()
-        GravarNoBanco("101 - 1", 1, {1, 2, 3})
-        GravarNoBanco("101 - 2", 2, {4, 5, 6})
+        GravarNoBanco(m_joao, "101 - 1", 1, {1, 2, 3})
+        GravarNoBanco(m_joao, "101 - 2", 2, {4, 5, 6})
         Assert.False(Com.EnviarDigitais(Dados, Selecao({"101 - 1", "x", "101", 1, 90}, {"101 - 2", "y", "101", 2, 90})).Erro)
         Assert.Equal({"AQID", "BAUG"}, NoTerminal("templates").Select(Function(t) CStr(t("template"))))
         Assert.Equal({"101 - 1", "101 - 2"}, Digitais().Rows.Cast(Of DataRow).Select(Function(r) CStr(r("template_codigo"))))
@@ -70,6 +70,30 @@ Public Class DigitaisTests
         Assert.Equal({555L}, NoTerminal("templates").Select(Function(t) CLng(t("user_id"))))
         Assert.False(Com.ApagarTodasDigitais(Dados).Erro)
         Assert.Empty(NoTerminal("templates"))
+    End Sub
+
+    <Fact>
+    Public Sub Mandig_cancelado_devolve_os_botoes_so_quando_o_envio_acaba()
+        Dim linhas As New List(Of String)
+        For pessoa = 201 To 250
+            Dim id = IncluirFuncionario("PESSOA", CStr(pessoa))
+            linhas.Add(LinhaFuncionario(CStr(pessoa), "PESSOA", CStr(pessoa)))
+            For dedo = 1 To 4
+                GravarNoBanco(id, pessoa & " - " & dedo, dedo, {CByte(dedo)})
+            Next
+        Next
+        EscreverFuncionarios(linhas.ToArray())
+        Assert.False(Com.EnviarFuncionarios(Dados).Erro)
+        EscreverArquivo(Pasta & "000001.cfg", "127.0.0.1", CStr(Dados.Porta), "255.0.0.0", "127.0.0.1", "admin", "admin")
+        modPRINCIPAL.m_silence = True
+        Using tela As New frmMANUTENCAO_BIOMETRIA
+            tela.Show()
+            tela.btnMARCAR_LOCAL.PerformClick()
+            ClicarLogo(tela.btnCANCELAR_COMU)
+            tela.btnENVIAR.PerformClick()
+            Assert.True(tela.btnENVIAR.Enabled)
+            Assert.Equal(200, NoTerminal("templates").Count)
+        End Using
     End Sub
 
     <Fact>

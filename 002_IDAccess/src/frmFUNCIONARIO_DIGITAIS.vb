@@ -207,7 +207,7 @@ Public Class frmFUNCIONARIO_DIGITAIS
 
 
     Private Sub btnCANCELAR_COMU_Click(sender As Object, e As EventArgs) Handles btnCANCELAR_COMU.Click
-        ' The flag is set first so the wait loop exits even if Cancelar does not end the call.
+        ' The flag drops the result of the call, which the wait loop still lets end first.
         m_cancelou = True
         m_funcionariosDigitais.Cancelar()
         btnCANCELAR_COMU.Enabled = False
@@ -614,13 +614,13 @@ Public Class frmFUNCIONARIO_DIGITAIS
         Dim result As IAsyncResult = delegateMetodoComunicacao.BeginInvoke(Sub(ar) delegateMetodoComunicacao.EndInvoke(ar), Nothing)
 
         'Aguardando a requisição
-        While Not result.IsCompleted() And Not m_cancelou
+        While Not result.IsCompleted()
             Thread.Sleep(100)
             Application.DoEvents()
         End While
 
         ' The flag is reset so the next operation starts uncancelled. On cancel,
-        ' retornoComunicacao is never read, because it may still be Nothing.
+        ' retornoComunicacao is never read.
         If m_cancelou Then
             m_cancelou = False
 
@@ -653,7 +653,7 @@ Public Class frmFUNCIONARIO_DIGITAIS
         Dim result As IAsyncResult = delegateMetodoComunicacao.BeginInvoke(Sub(ar) delegateMetodoComunicacao.EndInvoke(ar), Nothing)
 
         'Aguardando a requisição
-        While Not result.IsCompleted() And Not m_cancelou
+        While Not result.IsCompleted()
             Thread.Sleep(100)
             Application.DoEvents()
         End While
@@ -697,7 +697,7 @@ Public Class frmFUNCIONARIO_DIGITAIS
         Dim result As IAsyncResult = delegateMetodoComunicacao.BeginInvoke(Sub(ar) delegateMetodoComunicacao.EndInvoke(ar), Nothing)
 
         'Aguardando a requisição
-        While Not result.IsCompleted() And Not m_cancelou
+        While Not result.IsCompleted()
             Thread.Sleep(100)
             Application.DoEvents()
         End While

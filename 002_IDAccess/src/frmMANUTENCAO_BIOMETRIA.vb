@@ -11,7 +11,8 @@ Public Class frmMANUTENCAO_BIOMETRIA
     Private m_comunicacao As New Comunicacao
     Private m_dadosEquipamento As New Comunicacao.ConfiguracaoIdAccess
     ''' <summary>
-    ''' Set by Cancel, read by every wait and per-row loop, and reset when an operation ends.
+    ''' Set by Cancel, read after every wait and by every per-row loop, and reset when an operation
+    ''' ends.
     ''' </summary>
     Private m_cancelou As Boolean
 
@@ -99,11 +100,11 @@ Public Class frmMANUTENCAO_BIOMETRIA
             Dim dAsincrono As IAsyncResult = d.BeginInvoke(Sub(ar As IAsyncResult) d.EndInvoke(ar), Nothing)
 
             ' Aguarda concluir o delegate
-            While dAsincrono.IsCompleted = False And Not m_cancelou
-                ' Cancelling only ends this wait. The delegate keeps running on its pool thread,
-                ' and whatever it returns is ignored because the m_cancelou branch below is taken
-                ' first. Sleep plus DoEvents keeps the Cancel button clickable while the device
-                ' call runs.
+            While dAsincrono.IsCompleted = False
+                ' Cancelling does not end this wait, because the delegate goes on using
+                ' m_comunicacao and the device on its pool thread; whatever it returns is ignored
+                ' because the m_cancelou branch below is taken first. Sleep plus DoEvents keeps
+                ' the Cancel button clickable while the device call runs.
                 Threading.Thread.Sleep(100)
                 Windows.Forms.Application.DoEvents()
             End While
@@ -118,7 +119,7 @@ Public Class frmMANUTENCAO_BIOMETRIA
             Dim dAsincrono As IAsyncResult = d.BeginInvoke(Sub(ar As IAsyncResult) d.EndInvoke(ar), Nothing)
 
             ' Aguarda concluir o delegate
-            While dAsincrono.IsCompleted = False And Not m_cancelou
+            While dAsincrono.IsCompleted = False
                 Threading.Thread.Sleep(100)
                 Windows.Forms.Application.DoEvents()
             End While
@@ -302,7 +303,7 @@ Finalizar:
         Dim dAsincrono As IAsyncResult = d.BeginInvoke(Sub(ar As IAsyncResult) d.EndInvoke(ar), Nothing)
 
         ' Aguarda concluir o delegate
-        While dAsincrono.IsCompleted = False And Not m_cancelou
+        While dAsincrono.IsCompleted = False
             Threading.Thread.Sleep(100)
             Windows.Forms.Application.DoEvents()
         End While
@@ -417,7 +418,7 @@ Finalizar:
 
     Private Sub btnCANCELAR_COMU_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCANCELAR_COMU.Click
 
-        ' The flag is polled by the wait loops and per-row loops. It is cleared by
+        ' The flag is read after the wait loops and polled by the per-row loops. It is cleared by
         ' HabilitarBotoes(True) when the operation ends.
         m_cancelou = True
 
@@ -474,7 +475,7 @@ Finalizar:
         Dim dAsincrono As IAsyncResult = d.BeginInvoke(Sub(ar As IAsyncResult) d.EndInvoke(ar), Nothing)
 
         ' Aguarda concluir o delegate
-        While dAsincrono.IsCompleted = False And Not m_cancelou
+        While dAsincrono.IsCompleted = False
             Threading.Thread.Sleep(100)
             Windows.Forms.Application.DoEvents()
         End While
