@@ -34,6 +34,29 @@ Public Class CapturaTests
     End Sub
 
     <Fact>
+    Public Sub Incluir_salva_a_melhor_das_tres_capturas_que_ficaram()
+        Dim forte = Dedo("forte", 0.3, 120), media = Dedo("media", 0.3, 40)
+        Dim qualidadeMedia = Capturar(media, Nothing).Qualidade
+        Assert.True(qualidadeMedia < Capturar(forte, Nothing).Qualidade)
+        EscreverArquivo(Pasta & "000001.cfg", "127.0.0.1", CStr(Dados.Porta), "255.0.0.0", "127.0.0.1", "admin", "admin")
+        modPRINCIPAL.FuncionarioIDBio = IncluirFuncionario("JOAO", "101")
+        modPRINCIPAL.m_silence = True
+        Using tela As New frmFUNCIONARIO_DIGITAIS
+            tela.Show()
+            tela.btnINCLUIR.PerformClick()
+            Environment.SetEnvironmentVariable("FTRSCAN_IMAGE", forte)
+            tela.cmdCAPTURAR.PerformClick()
+            tela.btnAPAGAR_TODAS.PerformClick()
+            Environment.SetEnvironmentVariable("FTRSCAN_IMAGE", media)
+            For i = 1 To 3
+                tela.cmdCAPTURAR.PerformClick()
+            Next
+            tela.cmdCAP_OK.PerformClick()
+        End Using
+        Assert.Equal(qualidadeMedia, CInt(Digitais().Rows.Cast(Of DataRow).Single()("template_qualidade")))
+    End Sub
+
+    <Fact>
     Public Sub Dedos_diferentes_imagem_fraca_e_sem_imagem_sao_recusados()
         Dim bitmap As Bitmap = Nothing
         Dim templates = {Capturar(Dedo("a", 0.3, 120), bitmap), Capturar(Dedo("b", 1.4, 120), bitmap), Capturar(Dedo("c", 0.3, 120), bitmap)}

@@ -71,6 +71,16 @@ Public Class frmFUNCIONARIO_DIGITAIS
 
         m_listaDigitais.Rows.RemoveAt(m_listaDigitais.Rows.Count - 1)
 
+        ' The best template is sought again among the captures left, so a removed one is not saved.
+        m_melhorQualidade = 0
+        m_templateFinal = Nothing
+        For Each captura As DataRow In m_listaDigitais.Rows
+            If m_melhorQualidade < CInt(captura("qualidade")) Then
+                m_melhorQualidade = CInt(captura("qualidade"))
+                m_templateFinal = CType(captura("template"), Byte())
+            End If
+        Next
+
         ' After the row is removed, Rows.Count equals the index of the removed capture.
         ' ListarDigitais adds two controls per capture, a label and then a picture, so capture n
         ' sits at control indexes 2n and 2n+1. Removing index 2n twice drops both. Example: three
@@ -264,6 +274,9 @@ Public Class frmFUNCIONARIO_DIGITAIS
 
     Private Sub LimparDigitais()
         imgDIG_PRINC.Image = Nothing
+        ' No capture is kept as the best one, so a capture deleted or left behind is not saved.
+        m_templateFinal = Nothing
+        m_melhorQualidade = 0
 
         cmdCAPTURAR.Enabled = True
         cmdCAPTURAR.Tag = Nothing
@@ -283,6 +296,7 @@ Public Class frmFUNCIONARIO_DIGITAIS
         If m_listaDigitais.Columns.Count = 0 Then
             m_listaDigitais.Columns.Add("template", GetType(Byte()))
             m_listaDigitais.Columns.Add("imagem", GetType(Bitmap))
+            m_listaDigitais.Columns.Add("qualidade", GetType(Integer))
         End If
 
         Application.DoEvents()
@@ -315,7 +329,7 @@ Public Class frmFUNCIONARIO_DIGITAIS
         ' The terminal returns the template as Base64. It is stored as raw bytes.
         Dim template As Byte() = Convert.FromBase64String(resultadoTemplate.Template)
 
-        m_listaDigitais.Rows.Add(New Object() {template, newImagem})
+        m_listaDigitais.Rows.Add(New Object() {template, newImagem, resultadoTemplate.Qualidade})
 
         'Atribuindo o template com a maior qualidade à variavel m_templateFinal
         If m_melhorQualidade < resultadoTemplate.Qualidade Then
