@@ -73,17 +73,19 @@ Public Class FutronicFS80
         Dim dataInicio As New TimeSpan(Now.Ticks)
 
         ' Polls the sensor without pausing until a finger is detected.
-        Do While Now.Subtract(dataInicio).Second < TIMEOUT_CAPTURA
-            If TemDedoPresente() Then
-                imagem = BuscarImagem()
-                System.Threading.Thread.Sleep(200)
-                Exit Do
-            End If
-        Loop
-
-        ' Reached on both the capture and the timeout path, so the handle is always released once
-        ' opened.
-        FinalizarScanner()
+        Try
+            Do While Now.Subtract(dataInicio).Second < TIMEOUT_CAPTURA
+                If TemDedoPresente() Then
+                    imagem = BuscarImagem()
+                    System.Threading.Thread.Sleep(200)
+                    Exit Do
+                End If
+            Loop
+        Finally
+            ' Reached on the capture, the timeout and the error path, so the handle is always
+            ' released once opened.
+            FinalizarScanner()
+        End Try
 
         Return (imagem.Imagem IsNot Nothing)
     End Function
@@ -126,11 +128,17 @@ Public Class FutronicFS80
         Dim resultado As New ImagemDigital
         Dim tamanhoImagem As New _FTRSCAN_IMAGE_SIZE
 
-        ftrScanGetImageSize(m_scanner, tamanhoImagem)
+        ' A failed size query or read gives no image, so the capture fails instead of returning a
+        ' blank one.
+        If Not ftrScanGetImageSize(m_scanner, tamanhoImagem) Then
+            Return Nothing
+        End If
 
         ' Buffer sized from nImageSize. It is read below as one byte per pixel.
         Dim dados(tamanhoImagem.nImageSize - 1) As Byte
-        ftrScanGetImage(m_scanner, 4, dados)
+        If Not ftrScanGetImage(m_scanner, 4, dados) Then
+            Return Nothing
+        End If
 
         Dim img As New Bitmap(tamanhoImagem.nWidth, tamanhoImagem.nHeight)
         Dim cor As Int32
