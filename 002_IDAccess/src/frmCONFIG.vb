@@ -26,12 +26,10 @@ Public Class frmCONFIG
     ''' second click or an edit during the transfer would otherwise be processed.
     ''' </summary>
     Private Sub btnENVIAR_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnENVIAR.Click
-        If (ConsistirDados(True)) Then
+        ' SalvarDados checks the screen, copies it into m_dadosEquipamento and writes the file;
+        ' Enviar sends that object, so nothing is sent unless it succeeds.
+        If (SalvarDados(True)) Then
             AjustarTelaComunicacao(True)
-
-            ' Copies the screen into m_dadosEquipamento and writes the file; Enviar sends that
-            ' object, so this must run before the thread starts.
-            SalvarDados(True)
 
             Dim t As Thread = New Thread(New ThreadStart(AddressOf Enviar))
             t.Start()
@@ -48,10 +46,8 @@ Public Class frmCONFIG
     End Sub
 
     Private Sub btnRECEBER_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRECEBER.Click
-        If (ConsistirDados(False)) Then
+        If (SalvarDados(False)) Then
             AjustarTelaComunicacao(True)
-
-            SalvarDados(False)
 
             Dim t As Thread = New Thread(New ThreadStart(AddressOf Receber))
             t.Start()
@@ -300,7 +296,7 @@ Public Class frmCONFIG
                 Mensagem(m_traducao.TraduzPalavra("O campo", False, False) & " " & lblPORTA.Text & " " & m_traducao.TraduzPalavra("deve conter somente números", False, False), MsgBoxStyle.Exclamation)
                 txtPORTA.Focus()
                 Return False
-            ElseIf portaCorreta < 0 Then
+            ElseIf portaCorreta < 1 OrElse portaCorreta > 65535 Then
                 Mensagem(m_traducao.TraduzPalavra("Preencha o campo", False, False) & " " & lblPORTA.Text & " " & m_traducao.TraduzPalavra("corretamente", False, False), MsgBoxStyle.Exclamation)
                 txtPORTA.Focus()
                 Return False
