@@ -46,6 +46,9 @@ Public Class frmRECEBER
         Catch ex As Exception
             Mensagem(m_traducao.TraduzPalavra("Falha ao carregar dados de configuração", False, False), MsgBoxStyle.Critical)
             GravaErro(ex)
+            ' Nothing is received with incomplete settings, as the last record number may not be
+            ' read yet.
+            End
         End Try
     End Sub
 
