@@ -14,7 +14,7 @@ Public Class frmCONFIG
     Private m_alterouDados As Boolean
     Private m_traducao As New Secullum.Traducao.Traducao
 
-    Private Sub frmCONFIG_PRIMMEACESSO_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmCONFIG_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         m_idAccess = New Comunicacao
 
         AjustarTela()

@@ -189,7 +189,7 @@ Public Class frmFUNCIONARIO_DIGITAIS
 
     End Sub
 
-    Private Sub frmPESSOA_DIGITAIS_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmFUNCIONARIO_DIGITAIS_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' Se o modelo for IDFace, apenas a exclusão de biometrias é permitida. 
         If (Modelo = Comunicacao.TipoModelo.IdFace) Then
