@@ -207,7 +207,7 @@ Public Class FuncionariosDigitais
             Throw 
         End Try
     End Function
-    Function ExcluirDigital(TemplateCdigo As String) As ResultadoExclusaoDigital
+    Function ExcluirDigital(TemplateCodigo As String) As ResultadoExclusaoDigital
         Try
             Dim Banco As New BancoDeDados
             Dim Conexao As IDBConnection = Banco.RetornaConexao
@@ -215,7 +215,7 @@ Public Class FuncionariosDigitais
             Conexao.Inicia_Delete("funcionarios_digitais")
             ' Matches on template code alone, so rows of any employee and any biometric type with
             ' this code are deleted.
-            Conexao.Insere_Where("template_codigo", TemplateCdigo, TiposCampos.CARACTERE, "=")
+            Conexao.Insere_Where("template_codigo", TemplateCodigo, TiposCampos.CARACTERE, "=")
             If Conexao.Atualiza = 0 Then
                 Return ResultadoExclusaoDigital.RegistroNaoEncontrado
             Else

@@ -14,7 +14,7 @@ Public Class frmENVIAR
 
     Private Sub frmENVIAR_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' carrega configurações
-        Call CarrgarConfiguracoes()
+        Call CarregarConfiguracoes()
 
         ' arruma tela
         Call AjustarTela()
@@ -125,7 +125,7 @@ Public Class frmENVIAR
         Call m_traducao.TraduzTela(Me)
     End Sub
 
-    Private Sub CarrgarConfiguracoes()
+    Private Sub CarregarConfiguracoes()
 
         Try
             Dim arquivoSistema As String = RetornaCaminhoArquivoConfigs()

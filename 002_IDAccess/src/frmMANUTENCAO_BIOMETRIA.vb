@@ -749,18 +749,18 @@ Finalizar:
         If linha < 0 Or linha >= grade.Rows.Count Then Exit Sub
 
         ' Marca as linhas
-        Dim idFuncionrio As Object
+        Dim idFuncionario As Object
 
         With grade
 
             If .Rows.Count = 0 Then Exit Sub
 
             ' Pega o id do funcionário selecionado
-            idFuncionrio = .Rows(linha).Cells("n_identificador").Value
+            idFuncionario = .Rows(linha).Cells("n_identificador").Value
 
             ' An empty identifier leaves the selection as it was, so rows without an identifier
             ' are not grouped with each other.
-            If idFuncionrio.ToString.Length = 0 Then Exit Sub
+            If idFuncionario.ToString.Length = 0 Then Exit Sub
 
             ' Seleciona as digitais com o mesmo funcionario_id
             Dim talhao As Integer
@@ -769,7 +769,7 @@ Finalizar:
 
                 ' Equals compares the boxed cell values, so matches require both the same type and
                 ' the same value. A DBNull cell throws on .Value here only if it is Nothing.
-                If .Rows(talhao).Cells("n_identificador").Value.Equals(idFuncionrio) Then
+                If .Rows(talhao).Cells("n_identificador").Value.Equals(idFuncionario) Then
 
                     .Rows(talhao).Selected = True
 

@@ -21,7 +21,7 @@ Public Class frmRECEBER
         End If
     End Sub
 
-    Private Sub CarrgarConfiguracoes()
+    Private Sub CarregarConfiguracoes()
 
         Try
             Dim m_caminhoArquivoConfiguracoes As String = RetornaCaminhoArquivoConfigs()
@@ -57,7 +57,7 @@ Public Class frmRECEBER
     End Sub
 
     Private Sub frmRECEBER_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        CarrgarConfiguracoes()
+        CarregarConfiguracoes()
         m_objCOM = New Comunicacao
         m_traducao.TraduzTela(Me, Nothing, False, False)
     End Sub
