@@ -1129,17 +1129,17 @@ Public Class Comunicacao
     End Function
 
     Private Function EnviarDataHoraEquipamento(ByVal configuracaoIdAccess As ConfiguracaoIdAccess) As Boolean
-        Dim obj As New DataHoraJson
+        Dim dataHora As New DataHoraJson
 
-        obj.Dia = Now.Day
-        obj.Mes = Now.Month
-        obj.Ano = Now.Year
-        obj.Hora = Now.Hour
-        obj.Minuto = Now.Minute
-        obj.Segundo = Now.Second
+        dataHora.Dia = Now.Day
+        dataHora.Mes = Now.Month
+        dataHora.Ano = Now.Year
+        dataHora.Hora = Now.Hour
+        dataHora.Minuto = Now.Minute
+        dataHora.Segundo = Now.Second
 
         Dim url As String = CriarUrlServidor(configuracaoIdAccess, ENVIAR_DATA_HORA) & configuracaoIdAccess.SessaoWebService
-        Dim resultadoRequisicao As RespostaRequisicao = EnviarRequisicao(url, obj)
+        Dim resultadoRequisicao As RespostaRequisicao = EnviarRequisicao(url, dataHora)
 
         Return resultadoRequisicao.CodigoHttp = Net.HttpStatusCode.OK
     End Function

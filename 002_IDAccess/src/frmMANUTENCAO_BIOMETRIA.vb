@@ -763,19 +763,19 @@ Finalizar:
             If idFuncionario.ToString.Length = 0 Then Exit Sub
 
             ' Seleciona as digitais com o mesmo funcionario_id
-            Dim talhao As Integer
+            Dim indice As Integer
 
-            For talhao = 0 To .Rows.Count - 1
+            For indice = 0 To .Rows.Count - 1
 
                 ' Equals compares the boxed cell values, so matches require both the same type and
                 ' the same value. A DBNull cell throws on .Value here only if it is Nothing.
-                If .Rows(talhao).Cells("n_identificador").Value.Equals(idFuncionario) Then
+                If .Rows(indice).Cells("n_identificador").Value.Equals(idFuncionario) Then
 
-                    .Rows(talhao).Selected = True
+                    .Rows(indice).Selected = True
 
                 Else
 
-                    .Rows(talhao).Selected = False
+                    .Rows(indice).Selected = False
 
                 End If
 

@@ -24,12 +24,12 @@ Public Class frmRECEBER
     Private Sub CarregarConfiguracoes()
 
         Try
-            Dim m_caminhoArquivoConfiguracoes As String = RetornaCaminhoArquivoConfigs()
+            Dim caminhoArquivoConfiguracoes As String = RetornaCaminhoArquivoConfigs()
 
-            If File.Exists(m_caminhoArquivoConfiguracoes) Then
+            If File.Exists(caminhoArquivoConfiguracoes) Then
                 ' The file holds one value per line in this order: IP, port, subnet mask, gateway,
                 ' user, password. A missing or non-numeric port line throws into the Catch.
-                Using read = New StreamReader(m_caminhoArquivoConfiguracoes, Encoding.Default)
+                Using read = New StreamReader(caminhoArquivoConfiguracoes, Encoding.Default)
                     m_dadosEquipamento.Ip = read.ReadLine
                     m_dadosEquipamento.Porta = CInt(read.ReadLine)
                     m_dadosEquipamento.MascaraSubRede = read.ReadLine
@@ -64,12 +64,12 @@ Public Class frmRECEBER
 
     Private Sub frmRECEBER_Shown(sender As Object, e As EventArgs) Handles Me.Shown
 
-        Dim m_Thread As New Threading.Thread(New Threading.ThreadStart(AddressOf Coleta))
-        m_Thread.Start()
+        Dim threadColeta As New Threading.Thread(New Threading.ThreadStart(AddressOf Coleta))
+        threadColeta.Start()
 
         ' Sleeps 50 ms per pass and pumps messages so the cancel click can set m_cancelou.
         ' Cancelling only ends this wait; the statement after the loop ends the application.
-        While m_Thread.IsAlive AndAlso Not m_cancelou
+        While threadColeta.IsAlive AndAlso Not m_cancelou
             Threading.Thread.Sleep(50)
             Application.DoEvents()
         End While

@@ -240,14 +240,14 @@ Module modPRINCIPAL
     ''' a blank first line all give "0".
     ''' </summary>
     Function RetornaUltimoNSR() As String
-        Dim m_arquivoNSR As String = m_appPath & "UltimoNSR"
+        Dim arquivoNSR As String = m_appPath & "UltimoNSR"
 
-        m_arquivoNSR &= m_numeroEquipamento.ToString("000000")
-        m_arquivoNSR &= ".cfg"
+        arquivoNSR &= m_numeroEquipamento.ToString("000000")
+        arquivoNSR &= ".cfg"
 
         Dim nroNSR As String = "0"
-        If File.Exists(m_arquivoNSR) Then
-            Using Leitor = New StreamReader(m_arquivoNSR, Encoding.Default)
+        If File.Exists(arquivoNSR) Then
+            Using Leitor = New StreamReader(arquivoNSR, Encoding.Default)
                 If Not Leitor.EndOfStream Then
                     nroNSR = Leitor.ReadLine
                 End If
@@ -260,14 +260,14 @@ Module modPRINCIPAL
     End Function
 
     Sub SalvarUltimoNSR(nsr As String)
-        Dim m_arquivoNSR As String = m_appPath & "UltimoNSR"
+        Dim arquivoNSR As String = m_appPath & "UltimoNSR"
 
-        m_arquivoNSR &= m_numeroEquipamento.ToString("000000")
-        m_arquivoNSR &= ".cfg"
+        arquivoNSR &= m_numeroEquipamento.ToString("000000")
+        arquivoNSR &= ".cfg"
 
         ' Overwrites the file. An all-zero nsr is written as an empty line, which RetornaUltimoNSR
         ' reads back as "0".
-        Using Escritor As New StreamWriter(m_arquivoNSR)
+        Using Escritor As New StreamWriter(arquivoNSR)
             Escritor.WriteLine(TiraZerosEsquerda(nsr))
             Escritor.Close()
         End Using
