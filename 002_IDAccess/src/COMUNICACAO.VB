@@ -1035,13 +1035,13 @@ Public Class Comunicacao
         Dim listaFuncionariosEquipamento As List(Of PessoaJson) = CarregarPessoasEquipamento(configuracao)
 
         'Funcionários que não existem no equipamento.
-        Dim cadastrarPessoas As List(Of Funcionario) = funcionarios.FindAll(Function(itemSistema) Not listaFuncionariosEquipamento.Any(Function(itemEquipamento) CStr(itemSistema.Matricula) = CStr(itemEquipamento.Registro)))
+        Dim cadastrarPessoas As List(Of Funcionario) = funcionarios.FindAll(Function(itemSistema) Not listaFuncionariosEquipamento.Any(Function(itemEquipamento) itemSistema.Matricula = itemEquipamento.Registro))
 
         'Com existentes no Equipamento.
-        Dim pessoasExistentes As List(Of Funcionario) = funcionarios.FindAll(Function(itemSistema) listaFuncionariosEquipamento.Any(Function(itemEquipamento) CStr(itemSistema.Matricula) = CStr(itemEquipamento.Registro)))
+        Dim pessoasExistentes As List(Of Funcionario) = funcionarios.FindAll(Function(itemSistema) listaFuncionariosEquipamento.Any(Function(itemEquipamento) itemSistema.Matricula = itemEquipamento.Registro))
 
         'Funcionários no equipamento que não existem no sistema.
-        Dim pessoasApagar As List(Of PessoaJson) = listaFuncionariosEquipamento.FindAll(Function(itemEquipamento) Not funcionarios.Any(Function(itemSistema) CStr(itemSistema.Matricula) = CStr(itemEquipamento.Registro)) Or cadastrarPessoas.Any(Function(itemIncluir) CStr(itemIncluir.Matricula) = CStr(itemEquipamento.Registro)))
+        Dim pessoasApagar As List(Of PessoaJson) = listaFuncionariosEquipamento.FindAll(Function(itemEquipamento) Not funcionarios.Any(Function(itemSistema) itemSistema.Matricula = itemEquipamento.Registro) Or cadastrarPessoas.Any(Function(itemIncluir) itemIncluir.Matricula = itemEquipamento.Registro))
         Dim resultadoRequisicao As RespostaRequisicao
 
         resultadoRequisicao = ApagarPessoasGrupos(configuracao)
@@ -1231,7 +1231,7 @@ Public Class Comunicacao
             Return resultadoRequisicao
         End If
 
-        Dim cadastrarPessoas As List(Of Funcionario) = funcionarios.FindAll(Function(itemSistema) Not listaFuncionariosEquipamento.Any(Function(itemEquipamento) CStr(itemSistema.Matricula) = CStr(itemEquipamento.Registro)))
+        Dim cadastrarPessoas As List(Of Funcionario) = funcionarios.FindAll(Function(itemSistema) Not listaFuncionariosEquipamento.Any(Function(itemEquipamento) itemSistema.Matricula = itemEquipamento.Registro))
         resultadoRequisicao = IncluirPessoas(cadastrarPessoas, configuracao)
         If resultadoRequisicao.CodigoHttp <> Net.HttpStatusCode.OK Then
             Return resultadoRequisicao
@@ -1338,22 +1338,19 @@ Public Class Comunicacao
 
         Dim resultadoAcessos As AcessosJson = JsonConvert.DeserializeObject(Of AcessosJson)(resultadoRequisicao.Conteudo)
 
-        Dim posicao As Integer
         For Each acesso As AcessoJson In resultadoAcessos.Acessos
 
-            If resultadoAcessos.Acessos(posicao).PessoaId <> 0 Then
+            If acesso.PessoaId <> 0 Then
                 Dim dataHoraAcesso As DateTime = ConverterUnixTimeParaDateTime(acesso.DataHoraUnix)
                 Dim marcacaoOffline As New Marcacao
 
                 marcacaoOffline.Data = dataHoraAcesso.Date
-                marcacaoOffline.Hora = dataHoraAcesso.ToString("HHmm")
-                marcacaoOffline.Identificador = Convert.ToString(resultadoAcessos.Acessos(posicao).PessoaId)
-                marcacaoOffline.Nsr = CInt(resultadoAcessos.Acessos(posicao).RegistroId)
+                marcacaoOffline.Hora = dataHoraAcesso.ToString(FORMATO_HORA_MINUTO)
+                marcacaoOffline.Identificador = Convert.ToString(acesso.PessoaId)
+                marcacaoOffline.Nsr = CInt(acesso.RegistroId)
 
                 m_registrosOffline.Add(marcacaoOffline)
             End If
-
-            posicao += 1
         Next
 
         If m_registrosOffline.Count > 0 Then
@@ -1366,7 +1363,7 @@ Public Class Comunicacao
 
     Private Function ConverterUnixTimeParaDateTime(ByVal unixTime As Long) As DateTime
         Dim resultado As New DateTime(1970, 1, 1, 0, 0, 0, 0, DateTimeKind.Local)
-        Return resultado.AddSeconds(CDbl(unixTime)).ToLocalTime()
+        Return resultado.AddSeconds(unixTime).ToLocalTime()
     End Function
 
     Private Sub GravarArquivoBatidas()
@@ -1379,7 +1376,7 @@ Public Class Comunicacao
                 sw.Write(registro.Nsr.ToString.PadLeft(10, "0"c))
                 sw.Write(registro.Data.ToString("ddMMyyyy"))
                 sw.Write(registro.Hora)
-                sw.WriteLine(registro.Identificador.ToString.PadLeft(12, "0"c))
+                sw.WriteLine(registro.Identificador.PadLeft(12, "0"c))
             Next
 
         End Using
@@ -1647,7 +1644,6 @@ Public Class Comunicacao
     End Function
 
     Private Function ReceberDigitaisEquipamento(ByVal configuracao As ConfiguracaoIdAccess, ByVal tabelaDigitais As DataTable) As RetornoComunicacao
-        Dim i As Integer
         Dim localDigitais As New FuncionariosDigitais
         Dim retorno As New RetornoComunicacao
         Try
@@ -1657,7 +1653,6 @@ Public Class Comunicacao
 
             For Each funcionario In agrupamentoFuncionarios
                 Dim dedoFuncionario As Integer = 0
-                i += 1
                 Dim configRequisicao As New CarregarDigitaisJson
 
                 configRequisicao.Objeto = OBJETO_DIGITAIS
