@@ -165,16 +165,16 @@ Public Class Comunicacao
             m_comRepIDX.GravarDataHora(DateTime.Now)
 
             'Enviando horário de verão
-            Dim retorneIo As Boolean
+            Dim retornoIo As Boolean
             ' Date.MinValue means DST is not configured, so all zeros are sent instead of dates.
             If Me.Configuracao.VeraoDataInicio <> Nothing Then
-                m_comRepIDX.GravarConfigHVerao(Me.Configuracao.VeraoDataInicio.Year, Me.Configuracao.VeraoDataInicio.Month, Me.Configuracao.VeraoDataInicio.Day, Me.Configuracao.VeraoDataFim.Year, Me.Configuracao.VeraoDataFim.Month, Me.Configuracao.VeraoDataFim.Day, retorneIo)
+                m_comRepIDX.GravarConfigHVerao(Me.Configuracao.VeraoDataInicio.Year, Me.Configuracao.VeraoDataInicio.Month, Me.Configuracao.VeraoDataInicio.Day, Me.Configuracao.VeraoDataFim.Year, Me.Configuracao.VeraoDataFim.Month, Me.Configuracao.VeraoDataFim.Day, retornoIo)
             Else
-                m_comRepIDX.GravarConfigHVerao(0, 0, 0, 0, 0, 0, retorneIo)
+                m_comRepIDX.GravarConfigHVerao(0, 0, 0, 0, 0, 0, retornoIo)
             End If
 
             ' Only the DST write reports a result here, so only it can set the error.
-            If Not retorneIo Then
+            If Not retornoIo Then
                 retorno.MsgErro = "Falha ao enviar horário de verão"
                 retorno.Erro = True
             End If
@@ -425,7 +425,7 @@ Public Class Comunicacao
             Dim vLogradouro As String
             Dim vCNPJ As String
             Dim vNumero As String
-            Dim vRetorneIo As Boolean
+            Dim vRetornoIo As Boolean
             Dim strConteudoArquivoEmpresa As String
 
             'Lendo arquivo de empresa
@@ -457,9 +457,9 @@ Public Class Comunicacao
                 If retorno.Erro Then Return retorno
             End If
             'Enviando empresa
-            m_comRepIDX.GravarEmpregador(vCNPJ, vTipo, vNumero, vNome, vLogradouro, vRetorneIo)
+            m_comRepIDX.GravarEmpregador(vCNPJ, vTipo, vNumero, vNome, vLogradouro, vRetornoIo)
 
-            If Not vRetorneIo Then
+            If Not vRetornoIo Then
                 retorno.MsgErro = "Falha ao enviar empresa"
                 retorno.Erro = True
             End If
@@ -707,9 +707,9 @@ Public Class Comunicacao
         Dim retorno As New RetornoComunicacao
 
         Dim linha As String = ""
-        Dim vNomeFun As String = ""
-        Dim vCPF As String = ""
-        Dim mRectorneI As String = ""
+        Dim vPIS As String = ""
+        Dim vNSR As String = ""
+        Dim vDataHora As String = ""
         Dim pQuant_Rec As Integer = 0
         Dim vUltimoNSRequipamento As Integer = 0
         Dim vUltimoNSRcomputadorAntes As Integer = Configuracao.NSR
@@ -755,17 +755,16 @@ Public Class Comunicacao
                     End If
                     Dim tipo As String
                     ' Columns 0-8 hold the NSR and column 9 the record type. Only type 3 lines are
-                    ' written, as NSR(9) + type(1) + the 12 characters at 10 + the 12 characters
-                    ' at 22, so vCPF and vNomeFun hold those fields and not a document or a name.
+                    ' written, as NSR(9) + type(1) + date and time(12) + PIS(12).
                     tipo = linha.Substring(9, 1)
                     If tipo = "3" Then 'Excluir se quiser buscar outro tipo de registro
-                        vCPF = linha.Substring(0, 9)
-                        mRectorneI = linha.Substring(10, 12)
-                        vNomeFun = linha.Substring(22, 12)
-                        streamWriterRegistros.Write(vCPF)
+                        vNSR = linha.Substring(0, 9)
+                        vDataHora = linha.Substring(10, 12)
+                        vPIS = linha.Substring(22, 12)
+                        streamWriterRegistros.Write(vNSR)
                         streamWriterRegistros.Write(tipo)
-                        streamWriterRegistros.Write(mRectorneI)
-                        streamWriterRegistros.WriteLine(vNomeFun)
+                        streamWriterRegistros.Write(vDataHora)
+                        streamWriterRegistros.WriteLine(vPIS)
                     End If
                     ' The NSR is tracked for every record of every type, so the next download
                     ' starts after the last record read, not the last one written.
@@ -1066,12 +1065,12 @@ Public Class Comunicacao
         Dim retorno As New RetornoComunicacao
 
         Dim apagarFuncionario As Boolean
-        Dim retorneIo As Boolean
+        Dim retornoIo As Boolean
         Dim cpf As String = String.Empty
         Dim template As String = String.Empty
         Dim cpfAntigo As String = String.Empty
         Dim nome As String = String.Empty
-        Dim nenhumaDigitalCadastrada As Integer
+        Dim numeroId As Integer
         Dim senha As String = String.Empty
         Dim cartao As String = String.Empty
 
@@ -1113,12 +1112,12 @@ Public Class Comunicacao
 
 
                 'Verificando se o funcionário está cadastrado. Caso não esteja, envia.
-                If Not m_comRepIDX.LerDadosUsuario(Convert.ToInt64(cpf), nome, nenhumaDigitalCadastrada, senha, cartao, cod, vCod) Then
+                If Not m_comRepIDX.LerDadosUsuario(Convert.ToInt64(cpf), nome, numeroId, senha, cartao, cod, vCod) Then
 
                     'Se não estiver enviar o funcionário
-                    retorneIo = Me.EnviarFuncionarioDoBanco(cpf)
+                    retornoIo = Me.EnviarFuncionarioDoBanco(cpf)
 
-                    If retorneIo = False Then
+                    If retornoIo = False Then
                         retorno.MsgErro = "Falha ao enviar funcionários"
                         retorno.Erro = True
                         m_comRepIDX.Desconectar()
@@ -1136,8 +1135,8 @@ Public Class Comunicacao
                     apagarFuncionario = False
                 End If
 
-                m_comRepIDX.GravarTemplateUsuarioStr(Convert.ToInt64(cpf), template, retorneIo)
-                If retorneIo = False Then
+                m_comRepIDX.GravarTemplateUsuarioStr(Convert.ToInt64(cpf), template, retornoIo)
+                If retornoIo = False Then
                     retorno.MsgErro = "Falha ao enviar biometrias."
                     retorno.Erro = True
                     Exit For
@@ -1392,19 +1391,19 @@ Public Class Comunicacao
                 m_comRepIDX.iDClassPassword = Configuracao.Senha
             End If
 
-            Dim vRetorneIo As ErrosRep
+            Dim retornoConexao As ErrosRep
 
             If modPRINCIPAL.EhModeloRepiDClass Then
                 ' iDClass connects by URL built from Configuracao.IP on port 443. The DNS-resolved
                 ' address, Porta and ChaveComunicacao apply only to the other model.
-                vRetorneIo = m_comRepIDX.iDClass_Conectar(Me.IpComunicacaoIdClass, m_comRepIDX.iDClassLogin, m_comRepIDX.iDClassPassword, 443)
+                retornoConexao = m_comRepIDX.iDClass_Conectar(Me.IpComunicacaoIdClass, m_comRepIDX.iDClassLogin, m_comRepIDX.iDClassPassword, 443)
             Else
-                vRetorneIo = m_comRepIDX.Conectar(ipAUtilizar, Configuracao.Porta, Configuracao.ChaveComunicacao)
+                retornoConexao = m_comRepIDX.Conectar(ipAUtilizar, Configuracao.Porta, Configuracao.ChaveComunicacao)
             End If
 
-            If Not vRetorneIo = ErrosRep.OK Then
+            If Not retornoConexao = ErrosRep.OK Then
                 retorno.Erro = True
-                retorno.MsgErro = Me.RetornarMensagemErroConexao(vRetorneIo)
+                retorno.MsgErro = Me.RetornarMensagemErroConexao(retornoConexao)
                 retorno.EstiloMsg = MsgBoxStyle.Critical
                 Return retorno
             Else
