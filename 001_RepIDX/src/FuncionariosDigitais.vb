@@ -82,7 +82,7 @@ Public Class FuncionariosDigitais
 
                 .Insere_Where("template_codigo", TemplateCodigo, TiposCampos.CAracter, "=")
 
-                Dim tipoBiometria = If(Dedo = 10, BIOMETRIA_FACIAL, BIOMETRIA_REPIDX)
+                Dim tipoBiometria = If(Dedo = TiposDeDedos.Face, BIOMETRIA_FACIAL, BIOMETRIA_REPIDX)
                 .Insere_Where("tipo_biometria", tipoBiometria, TiposCampos.Inteiro, "=")
 
                 If .Atualiza = 0 Then
@@ -148,7 +148,7 @@ Public Class FuncionariosDigitais
             End If
 
             Dim FuncionarioID = CInt(funcionariosTable.Rows(0)("id"))
-            Dim isFacial = CInt(dr("dedo")) = 10
+            Dim isFacial = CInt(dr("dedo")) = TiposDeDedos.Face
             Dim tipoBiometria = If(isFacial, FuncionariosDigitais.BIOMETRIA_FACIAL, FuncionariosDigitais.BIOMETRIA_REPIDX)
 
             ' Deleting the same employee, finger and type first makes a repeated import replace
@@ -225,7 +225,7 @@ Public Class FuncionariosDigitais
 
             Dim dedo = CInt(dr("dedo"))
             ' Example: dedo 1 gives "A" and dedo 3 gives "C".
-            dr("dedoLetra") = If(dedo = 10, "Face", Chr(64 + dedo))
+            dr("dedoLetra") = If(dedo = TiposDeDedos.Face, "Face", Chr(64 + dedo))
         Next
 
         table.Columns.Remove("temp")
