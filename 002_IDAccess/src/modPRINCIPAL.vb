@@ -274,17 +274,17 @@ Module modPRINCIPAL
     End Sub
 
     Public Sub CentralizaObjeto(ByVal controle As Control, ByVal pai As Control)
-        Dim larguraTela As Integer = pai.Height
+        Dim alturaTela As Integer = pai.Height
 
         ' Only a parent whose immediate base type is Form gets the 34 subtracted. A form derived
         ' through another class does not.
         If pai.GetType.BaseType Is GetType(Form) Then
-            larguraTela -= 34
+            alturaTela -= 34
         End If
 
         Try
             With controle
-                .Location = New Point((pai.Width \ 2) - (.Width \ 2), (larguraTela \ 2) - ((.Height) \ 2))
+                .Location = New Point((pai.Width \ 2) - (.Width \ 2), (alturaTela \ 2) - (.Height \ 2))
             End With
         Catch ex As Exception
 
@@ -296,9 +296,8 @@ Module modPRINCIPAL
     ''' </summary>
     Public Function EhZero(N_Identificador As String) As Boolean
         Dim resultado As Boolean = True
-        Dim itens As String = N_Identificador
 
-        For Each c As Char In itens
+        For Each c As Char In N_Identificador
             If c <> "0" Then
                 resultado = False
                 Exit For
@@ -329,7 +328,7 @@ Module modPRINCIPAL
         Dim stb As New StringBuilder
         Dim H As Integer
 
-        H = Int(Minutos \ 60)
+        H = Minutos \ 60
         stb.Append(H.ToString("00"))
 
         stb.Append(":")

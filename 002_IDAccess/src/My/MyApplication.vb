@@ -4,7 +4,7 @@ Namespace My
     Partial Friend Class MyApplication
 
         Private Sub MyApplication_Startup(ByVal sender As Object, ByVal e As ApplicationServices.StartupEventArgs) Handles Me.Startup
-            Dim i As Form = Nothing
+            Dim formulario As Form = Nothing
 
             Try
                 m_appPath = My.Application.Info.DirectoryPath
@@ -48,27 +48,27 @@ Namespace My
 
                 Select Case My.Application.CommandLineArgs(1).ToLower()
                     Case "config"
-                        i = My.Forms.frmCONFIG
+                        formulario = My.Forms.frmCONFIG
                     Case "env"
-                        i = My.Forms.frmENVIAR
+                        formulario = My.Forms.frmENVIAR
                     Case "rec"
-                        i = My.Forms.frmRECEBER
+                        formulario = My.Forms.frmRECEBER
                     Case "mandig"
-                        i = My.Forms.frmMANUTENCAO_BIOMETRIA
+                        formulario = My.Forms.frmMANUTENCAO_BIOMETRIA
                     Case "caddig"
-                        i = My.Forms.frmFUNCIONARIO_DIGITAIS
+                        formulario = My.Forms.frmFUNCIONARIO_DIGITAIS
                         FuncionarioIDBio = CInt(My.Application.CommandLineArgs(2))
                 End Select
-            Catch ar As Exception
+            Catch ex As Exception
                 Mensagem("Parâmetros incorretos", MsgBoxStyle.Critical)
-                GravaErro(ar)
+                GravaErro(ex)
                 End
             End Try
 
-            If i Is Nothing Then
+            If formulario Is Nothing Then
                 End
             Else
-                My.Application.MainForm = i
+                My.Application.MainForm = formulario
             End If
         End Sub
 
