@@ -572,7 +572,7 @@ Public Class Comunicacao
                         Dim tipoNProvisorio As NProvisorio = CType(Me.Configuracao.NumeroProvisorio, NProvisorio)
                         ' Padding to 20 gives RetornarNumeroLidoRfId its 8-digit tail and
                         ' FormatarBarras enough digits to trim.
-                        vValorBarras = vValorBarras.ToString().PadLeft(20, "0"c)
+                        vValorBarras = vValorBarras.PadLeft(20, "0"c)
                         ' NaoUtilizar, and any stored value outside 0-2, keeps the barcode and
                         ' RFID derived from the card number.
                         Select Case tipoNProvisorio
@@ -1265,8 +1265,7 @@ Public Class Comunicacao
 
                 idBio.CapturarDigital(imagemDigital)
 
-                Dim bmp As Bitmap = idBio.ImageBufferToBitmap(imagemDigital.imageBuf, imagemDigital.largura, imagemDigital.altura)
-                imagem = bmp
+                imagem = idBio.ImageBufferToBitmap(imagemDigital.imageBuf, imagemDigital.largura, imagemDigital.altura)
                 template = Convert.FromBase64String(imagemDigital.template)
                 qualidade = imagemDigital.qualidade
                 idBio.FinalizarScanner()
@@ -1550,9 +1549,7 @@ Public Class Comunicacao
         ' Example: the last 8 digits "12345678" split into 123 and 45678, giving 123 * 65536 +
         ' 45678 = 8106606. The product is Integer arithmetic, so a comma-form high part above
         ' 32767 overflows and throws.
-        Dim vNumeroLido As UInteger = CUInt((parteAltaRfid * 65536) + parteBaixaRfid)
-
-        Return vNumeroLido
+        Return CUInt((parteAltaRfid * 65536) + parteBaixaRfid)
     End Function
 
 
