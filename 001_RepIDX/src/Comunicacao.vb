@@ -707,7 +707,7 @@ Public Class Comunicacao
         Dim retorno As New RetornoComunicacao
 
         Dim linha As String = ""
-        Dim vPIS As String = ""
+        Dim vDocumento As String = ""
         Dim vNSR As String = ""
         Dim vDataHora As String = ""
         Dim pQuant_Rec As Integer = 0
@@ -755,16 +755,16 @@ Public Class Comunicacao
                     End If
                     Dim tipo As String
                     ' Columns 0-8 hold the NSR and column 9 the record type. Only type 3 lines are
-                    ' written, as NSR(9) + type(1) + date and time(12) + PIS(12).
+                    ' written, as NSR(9) + type(1) + date and time(12) + document(12).
                     tipo = linha.Substring(9, 1)
                     If tipo = "3" Then 'Excluir se quiser buscar outro tipo de registro
                         vNSR = linha.Substring(0, 9)
                         vDataHora = linha.Substring(10, 12)
-                        vPIS = linha.Substring(22, 12)
+                        vDocumento = linha.Substring(22, 12)
                         streamWriterRegistros.Write(vNSR)
                         streamWriterRegistros.Write(tipo)
                         streamWriterRegistros.Write(vDataHora)
-                        streamWriterRegistros.WriteLine(vPIS)
+                        streamWriterRegistros.WriteLine(vDocumento)
                     End If
                     ' The NSR is tracked for every record of every type, so the next download
                     ' starts after the last record read, not the last one written.
